@@ -1,0 +1,53 @@
+Partial Public Class GridEditorPlayback
+    Inherits Vixen.OutputPlugInUIBase
+
+    Private WithEvents GradFinishToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Private WithEvents GradStartToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Private WithEvents gradientToolStripSplitButton As System.Windows.Forms.ToolStripSplitButton
+    Private WithEvents gradientFXToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Private WithEvents zoomFXTStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Private WithEvents scrollFXToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Private WithEvents selectionPaintToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Private WithEvents color00ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Private WithEvents color01ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Private WithEvents color02ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Private WithEvents color03ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Private WithEvents color04ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Private WithEvents color05ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Private WithEvents color06ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Private WithEvents color07ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Private WithEvents color08ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Private WithEvents color09ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Private WithEvents color10ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Private WithEvents color11ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Private WithEvents color12ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Private WithEvents color13ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Private WithEvents color14ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Private WithEvents color15ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Private WithEvents customColorToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Private WithEvents rectPaintToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Private WithEvents ovalPaintToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Private WithEvents freePaintToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Private WithEvents otherFXToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Private WithEvents rotateFXToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Private WithEvents fadeFXToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Private WithEvents helpToolStripButton As System.Windows.Forms.ToolStripButton
+    Private WithEvents colorcopyToolStripButton As VixenGridEditor.MyCustomControls.TwoPictureToolStripButton
+    Private WithEvents copyToolStripButton As System.Windows.Forms.ToolStripButton
+    Private WithEvents pasteToolStripButton As System.Windows.Forms.ToolStripButton
+    Private WithEvents cutToolStripButton As System.Windows.Forms.ToolStripButton
+    Private WithEvents newToolStripButton As System.Windows.Forms.ToolStripButton
+    Private WithEvents colorToolStripSplitButton As System.Windows.Forms.ToolStripSplitButton
+    Private WithEvents fxToolStripSplitButton As System.Windows.Forms.ToolStripSplitButton
+    Private WithEvents shapeToolStripSplitButton As System.Windows.Forms.ToolStripSplitButton
+    Private WithEvents notesTextBox As VixenGridEditor.MyCustomControls.AutoSelectTextBox
+    Private WithEvents notesToolStripButton As VixenGridEditor.MyCustomControls.TwoPictureToolStripButton
+    Private WithEvents recentFrameToolStripButton As System.Windows.Forms.ToolStripButton
+    Private WithEvents seqTimer As System.Windows.Forms.Timer
+    Private WithEvents timelineToolStripTrackBar As VixenGridEditor.MyCustomControls.ToolStripTrackBar
+    Private WithEvents currentFrameToolStripTextBox As VixenGridEditor.MyCustomControls.AutoSelectToolStripTextBox
+    Private WithEvents playPauseToolStripButton As VixenGridEditor.MyCustomControls.TwoPictureToolStripButton
+    Private WithEvents lastFrameToolStripButton As System.Windows.Forms.ToolStripButton
+    Private WithEvents nextFrameToolStripButton As VixenGridEditor.MyCustomControls.AutoRepeatToolStripButton
+    Private WithEvents prevFrameToolStripButton As VixenGridEditor.MyCustomControls.AutoRepeatToolStripButton
+End Class
