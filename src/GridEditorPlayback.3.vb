@@ -287,7 +287,6 @@ whoops:
             Return rezult
         End Get
     End Property
-    WithEvents m_vixplay, m_vixstart, m_vixpause, m_vixstop As ToolStripItem
     Dim m_stopwatch As New Stopwatch
     Dim m_prevmouse As New MouseTracker, m_seq As MySequence = Nothing, m_setupNode As XmlNode = Nothing
     Dim m_notesNode, m_playbackSettings As XmlNode, m_dirtydesc As String = String.Empty

@@ -21,6 +21,10 @@ Partial Public Class GridEditorPlayback
         End Function
     End Class
 
+    ''' <summary>
+    ''' Declared WithEvents so handlers in this class follow whichever item is assigned to each
+    ''' field.
+    ''' </summary>
     Private WithEvents m_vixplay As ToolStripItem, m_vixstart As ToolStripItem, m_vixpause As ToolStripItem, m_vixstop As ToolStripItem, m_vixtime As ToolStripLabel
     Private Enum PlaybackState
         Running = 0

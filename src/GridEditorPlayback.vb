@@ -87,30 +87,17 @@ Partial Public Class GridEditorPlayback
     Private m_chwidth As Integer
 
     Private m_vixstate As PlaybackState
-    ''' <summary>
-    ''' Declared WithEvents so handlers in this class follow whichever item is assigned to each
-    ''' field.
-    ''' </summary>
-    Private WithEvents m_vixtime As System.Windows.Forms.ToolStripLabel
-    Private WithEvents m_vixstart As System.Windows.Forms.ToolStripItem
-    Private WithEvents m_vixpause As System.Windows.Forms.ToolStripItem
-    Private WithEvents m_vixstop As System.Windows.Forms.ToolStripItem
-
     Private m_mostrecentstart As Long
     Private m_adjtime As Long
     Private m_curframe As Integer
     Private m_curempty As Boolean
     Private m_recentframe As Integer
     Private m_notes As FixedupSortedList(Of Integer, String)
-    Private m_seq As MySequence
-    Private m_setupNode As Xml.XmlNode
-    Private m_playbackSettings As System.Xml.XmlNode
     ''' <summary>
     ''' Holds one of ConfirmChanges, KeepChanges or NoChanges; m_dirtydesc travels with it and is
     ''' logged in Dispose.
     ''' </summary>
     Private m_dirty As DialogResult
-    Private m_dirtydesc As String
     ''' <summary>
     ''' These three map the change states onto distinct DialogResult members; m_dirty holds one of
     ''' them, so they must stay distinct from each other.
@@ -123,11 +110,9 @@ Partial Public Class GridEditorPlayback
     Private m_rdiff As Integer
     Private m_gdiff As Integer
     Private m_bdiff As Integer
-    Private m_gradfinishcolor As Color
     Private m_gradstartframe As Integer
     Private m_gradfinishframe As Integer
 
     Private m_selectedPalette As ToolStripMenuItem
-    Private m_doingrepos As Boolean
 
 End Class
