@@ -85,6 +85,7 @@ ErrorHandler:
         m_setupData = setupData
         m_setupNode = setupNode
         DebugFile = Rel2Abs(SafeInner(setupNode.SelectSingleNode("DebugFile"), String.Empty, 0), executableObject.FileName)
+        m_logfile = DebugFile
         ' The "from" and "to" attributes are 1-based, but the stored range is 0-based. For
         ' example, from=1 and to=16 gives 0..15.
         m_startChannel = Convert.ToInt32(m_setupNode.Attributes("from").Value) - 1

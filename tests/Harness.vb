@@ -60,6 +60,24 @@ Friend Module Harness
         Loop While clock.ElapsedMilliseconds < milliseconds
     End Sub
 
+    ''' <summary>
+    ''' Writes the sample sequence, changed as given, to a new folder and opens it in the host.
+    ''' </summary>
+    Function OpenSample(Optional change As Action(Of XmlDocument) = Nothing) As HostWindow
+        Return HostWindow.Open(WriteSample(change))
+    End Function
+
+    Function WriteSample(Optional change As Action(Of XmlDocument) = Nothing) As String
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "grid-" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(folder)
+        Dim doc As New XmlDocument
+        doc.Load(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "sample.vix"))
+        If change IsNot Nothing Then change(doc)
+        Dim file As String = Path.Combine(folder, "sample.vix")
+        doc.Save(file)
+        Return file
+    End Function
+
     Function Reload(file As String) As XmlDocument
         Dim doc As New XmlDocument
         doc.Load(file)
