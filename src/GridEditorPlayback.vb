@@ -75,15 +75,15 @@ Partial Public Class GridEditorPlayback
     Private m_readonly As Boolean
     Private m_bkgImageBuffer(,) As UInteger
     Private m_cellSize As Integer
-    Private m_channelBrush As SolidBrush
+    Private m_channelBrush As New SolidBrush(Color.Black)
     Private m_channelColors() As Drawing.Color
-    Private m_previewBitmaps As Dictionary(Of Integer, List(Of UInteger))
+    Private m_previewBitmaps As New Dictionary(Of Integer, List(Of UInteger))
     Private m_bkgImageBitmap As Image
     Private m_startChannel As Integer
     Private m_endChannel As Integer
     Private m_bkimgScroll() As Integer
-    Private m_channelPen As Pen
-    Private m_outline As Dictionary(Of UInteger, List(Of Integer))
+    Private m_channelPen As New Pen(Color.Black)
+    Private m_outline As New Dictionary(Of UInteger, List(Of Integer))
     Private m_chwidth As Integer
 
     Private m_vixstate As PlaybackState
