@@ -91,12 +91,12 @@ ErrorHandler:
         m_startChannel = Convert.ToInt32(m_setupNode.Attributes("from").Value) - 1
         m_endChannel = Convert.ToInt32(m_setupNode.Attributes("to").Value) - 1
         DebugMsg("initialize " & m_setupNode.Attributes("id").Value & ": start ch " & m_startChannel & ", end ch " & m_endChannel & ", seq ch " & executableObject.Channels.Count)
-        If m_endChannel > executableObject.Channels.Count Then ' check for not enough channels
+        If m_endChannel >= executableObject.Channels.Count Then ' check for not enough channels
             Dim fewer As String = IIf(m_endChannel - m_startChannel + 1 = 1, "channel", "channels").ToString
-            Dim is_are As String = IIf(executableObject.Channels.Count - m_startChannel + 1 = 1, "is", "are").ToString
-            MessageBox.Show(String.Format("Not enough channels: plug-in is configured to use {0} {1}, but there {3} only {2} available.  Plug-in will continue, but with fewer channels.", m_endChannel - m_startChannel + 1, fewer, executableObject.Channels.Count - m_startChannel + 1, is_are), Me.Name, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-            ' Playback continues with the range capped to the sequence's channel count.
-            m_endChannel = executableObject.Channels.Count
+            Dim is_are As String = IIf(executableObject.Channels.Count - m_startChannel = 1, "is", "are").ToString
+            MessageBox.Show(String.Format("Not enough channels: plug-in is configured to use {0} {1}, but there {3} only {2} available.  Plug-in will continue, but with fewer channels.", m_endChannel - m_startChannel + 1, fewer, executableObject.Channels.Count - m_startChannel, is_are), Me.Name, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            ' Playback continues with the range capped to the sequence's last channel.
+            m_endChannel = executableObject.Channels.Count - 1
         End If
 
         m_setupData.GetBytes(m_setupNode, "BackgroundImage", New Byte() {})
