@@ -1667,7 +1667,7 @@ L0:     '###10### Throws an error up the call stack
             ' "number" is the absolute channel number. Each Channel's text is base64 of packed
             ' cell keys, 4 bytes each in BitConverter order; a length that is not a multiple of 4
             ' makes ToUInt32 throw at the tail.
-            i = Convert.ToInt32(e.Attributes.Item("number").Value)
+            i = Convert.ToInt32(e.Attributes("number").Value)
 
             'ignore channels outside our range
             If (i < m_startChannel) Or (i > m_endChannel) Then Continue For
@@ -1813,7 +1813,7 @@ L0:     '###10### Throws an error up the call stack
                 '## blow away current bitmaps in our channel range
                 'NOTE CAREFULLY: this DOES delete channels
                 For Each n As Xml.XmlNode In destnode.SelectNodes("Channels/Channel")
-                    Dim i As Integer = Convert.ToInt32(n.Attributes.Item("number").Value)
+                    Dim i As Integer = Convert.ToInt32(n.Attributes("number").Value)
                     If (i < m_startChannel) Or (i > m_endChannel) Then Continue For
                     DebugMsg("remove my old channel " & i)
                     n.ParentNode.RemoveChild(n)
