@@ -597,7 +597,7 @@ L0:     MsgBox("Closing: " & Err.Description & " at " & Erl())
         Dim rowsize As Integer
         Dim bitValues() As Byte
 
-        If Not Clipboard.GetDataObject.GetDataPresent(DataFormats.Bitmap) Then
+        If Not Clipboard.ContainsData(DataFormats.Bitmap) Then
             MessageBox.Show("No bitmap found on clipboard.", Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return
         End If

@@ -301,7 +301,7 @@ err:
 				 toolStripContainer1.BottomToolStripPanel.Contains(drawToolStrip) Or _
 				 toolStripContainer1.BottomToolStripPanel.Contains(statusToolStrip))
 			' Paste is offered only when the clipboard holds a bitmap.
-			copyToolStripButton.Enabled = Clipboard.GetDataObject.GetDataPresent(DataFormats.Bitmap)
+			pasteToolStripButton.Enabled = Clipboard.ContainsData(DataFormats.Bitmap)
 		End If
 		toolStripContainer1.LeftToolStripPanelVisible = l
 		toolStripContainer1.RightToolStripPanelVisible = r

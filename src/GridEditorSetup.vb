@@ -1004,7 +1004,7 @@ L0:     '###10### Throws an error up the call stack
 
     Private Sub PasteClipboardToGrid(ByVal selpixel As Integer)
         '## try to grab bitmap
-        If Not Clipboard.GetDataObject.GetDataPresent(DataFormats.Bitmap) Then
+        If Not Clipboard.ContainsData(DataFormats.Bitmap) Then
             MessageBox.Show("No bitmap found on clipboard.", _
                             Me.Text, _
                             MessageBoxButtons.OK, _
