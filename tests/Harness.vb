@@ -37,6 +37,9 @@ Friend Module Harness
                              Dialogs.Start()
                              body()
                              Dialogs.Finish()
+                         Catch ex As ThreadAbortException
+                             failure = ex
+                             Thread.ResetAbort()
                          Catch ex As Exception
                              failure = ex
                          Finally
@@ -205,8 +208,9 @@ Friend Module Dialogs
             If Dismissing Then
                 answer = Reply(DialogResult.No)
             ElseIf Answers.Count = 0 Then
+                ' OK, since Cancel on the plug-in's error box aborts the thread.
                 Failures.Add("unexpected dialog: " & Describe(form))
-                answer = Reply(DialogResult.Cancel)
+                answer = Reply(DialogResult.OK)
             Else
                 answer = Answers.Dequeue()
             End If
