@@ -50,8 +50,8 @@ Partial Public Class GridEditorPlayback
         For Each ch In m_outline(key)
 
             x = ch + m_startChannel
-            DebugMsg("mouse is over channel " & x & "..+" & (m_chwidth - 1) & ", sel color " & (ColorName(m_selectedPalette.BackColor, True)))
-            stb.AppendFormat(", {0}", LeftOf(StrBtwn(m_seq(x + 1).Name, "[", "]"), " R"))
+            DebugMsg("mouse is over channel " & x & "..+" & (m_chwidth - 1) & ", sel color " & (ColorName(colorToolStripSplitButton.BackColor, True)))
+            stb.AppendFormat(", {0}", LeftOf(StrBtwn(m_seq(x).Name, "[", "]"), " R"))
 
             ' bah. just record an update; don't try to change state here (it upsets vixen)
             Select Case e.Button
