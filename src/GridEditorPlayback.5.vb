@@ -110,7 +110,7 @@ Partial Public Class GridEditorPlayback
 				End Select
 
 				' are any of the this channels' color components non-black?
-1121:				If c <> Color.Black Then
+1121:				If c.ToArgb <> Color.Black.ToArgb Then
 					m_curempty = False
 
 					' for every spot in every preview event that involves this channel number, compute & set max color component
