@@ -384,9 +384,9 @@ err:
 			ms += 60000 * SafeInt(timestamp, 0, -1)
 			If Not String.IsNullOrEmpty(secs) Then ms += 1000 * SafeInt(secs.Substring(1), 0, -1 - ms)
 			If Not String.IsNullOrEmpty(millisecs) Then ms += SafeInt(millisecs.Substring(1), 0, -1 - ms)
-			' "1:01.700" at 50 ms per frame gives 61700 \ 50 = 1234. Integer division rounds
-			' partial frames down.
-			ms = ms \ m_seq.EventPeriod
+			' "1:01.700" at 50 ms per frame gives 61700 / 50 = 1234. Partial frames round down,
+			' so an unreadable part's negative total stays below frame 0.
+			ms = CInt(Math.Floor(ms / m_seq.EventPeriod))
 		End If
 		Return ms
 	End Function
