@@ -96,8 +96,13 @@ Friend Module Harness
         Throw New MissingMemberException(name)
     End Function
 
+    ''' <summary>
+    ''' Reads a field, or the property that VB makes of a WithEvents field.
+    ''' </summary>
     Function GetField(Of T)(target As Object, name As String) As T
-        Return CType(CType(Member(target.GetType, name), FieldInfo).GetValue(target), T)
+        Dim found As MemberInfo = Member(target.GetType, name)
+        If TypeOf found Is PropertyInfo Then Return CType(CType(found, PropertyInfo).GetValue(target), T)
+        Return CType(CType(found, FieldInfo).GetValue(target), T)
     End Function
 
     Sub SetField(target As Object, name As String, value As Object)
