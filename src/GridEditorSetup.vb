@@ -401,7 +401,7 @@ L0:     '###10### Throws an error up the call stack
 
     ''' <summary>
     ''' The first event anchors the drag in m_drawrect(0) and (2). Later events on a new cell pass
-    ''' the offset from that anchor to ShiftBitmaps and append its report to the status text.
+    ''' the offset from the last cell, (2), to ShiftBitmaps and append its report to the status text.
     ''' </summary>
     Private Sub MovePreview(ByVal x As Integer, ByVal y As Integer)
         If m_prevch = -1 Then
@@ -421,7 +421,7 @@ L0:     '###10### Throws an error up the call stack
 
         '## try to move existing bitmaps
         Dim linkdelta As String = ShiftBitmaps(Me.channelsToolStripComboBox.SelectedIndex, _
-                                                x - m_drawrect(0).X, y - m_drawrect(0).Y)
+                                                x - m_drawrect(2).X, y - m_drawrect(2).Y)
 
         m_drawrect(2).X = x
         m_drawrect(2).Y = y
