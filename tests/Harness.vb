@@ -47,7 +47,7 @@ Friend Module Harness
                              done.Set()
                          End Try
                      End Sub)
-            done.Wait()
+            If Not done.Wait(TimeSpan.FromMinutes(2)) Then Throw New TimeoutException("The UI thread is stuck, most likely on a dialog that nothing answers.")
         End Using
         If failure IsNot Nothing Then ExceptionDispatchInfo.Capture(failure).Throw()
     End Sub
@@ -184,6 +184,16 @@ Friend Module Dialogs
         Return Sub(form)
                    Descendants(form).OfType(Of TextBox).First.Text = text
                    Descendants(form).OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = "OK").PerformClick()
+               End Sub
+    End Function
+
+    ''' <summary>
+    ''' Types the path into a file dialog's name box and presses Open or Save.
+    ''' </summary>
+    Function ChooseFile(path As String) As Action(Of Form)
+        Return Sub(form)
+                   Descendants(form).OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = path
+                   Descendants(form).OfType(Of Button).First(Function(b) b.Text = "Open" OrElse b.Text = "Save").PerformClick()
                End Sub
     End Function
 
