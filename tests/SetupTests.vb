@@ -76,7 +76,7 @@ Public Class SetupTests
         RunSetupOnUi(Sub(dialog)
                          Assert.Equal("8 x 4", GetField(Of ToolStripItem)(dialog, "resolutionToolStripTextBox").Text)
                          Assert.Equal(New Size(72, 36), Picture(dialog).Size)
-                         Assert.Equal(New Size(500, 300), dialog.ClientSize)
+                         Assert.Equal(New Size(700, 420), dialog.ClientSize)
                          Assert.True(GetField(Of ToolStripMenuItem)(dialog, "rgbToolStripMenuItem").Checked)
                          Assert.True(GetField(Of ToolStripMenuItem)(dialog, "respectOrderToolStripMenuItem").Checked)
                          Assert.Equal(12, GetField(Of TrackBar)(dialog, "brightnessTrackBar").Value)
