@@ -9,9 +9,14 @@ Public Class PlaybackTests
 
     Private Shared Function Open(Optional change As Action(Of XmlDocument) = Nothing) As GridEditorPlayback
         Dim host As HostWindow = OpenSample(change)
-        ' Long enough for the window's timer to find the host's transport buttons.
-        Pump(300)
-        Return host.MdiChildren.OfType(Of GridEditorPlayback).Single
+        Pump()
+        Dim playback As GridEditorPlayback = host.MdiChildren.OfType(Of GridEditorPlayback).Single
+        ' The window's timer finds the host's transport buttons and time label within a tick or two.
+        Dim clock As Stopwatch = Stopwatch.StartNew()
+        Do While GetField(Of ToolStripItem)(playback, "m_vixtime") Is Nothing AndAlso clock.ElapsedMilliseconds < 5000
+            Pump(20)
+        Loop
+        Return playback
     End Function
 
     ''' <summary>
@@ -109,9 +114,11 @@ Public Class PlaybackTests
                  HostItem(playback, "F8").PerformClick()
                  HostItem(playback, "F5").PerformClick()
                  Pump(400)
-                 ' A frame among 0-19: one pixel red, the rest dark.
-                 Dim lit As UInteger() = Cells(playback).Cast(Of UInteger).Where(Function(c) c <> 0).ToArray
-                 Assert.Equal({&HFFFF0000UI}, lit)
+                 ' The last frame sent, one of 0-19, lights just its own pixel red.
+                 Dim shown As Integer = GetField(Of Integer)(CType(playback.MdiParent, HostWindow).SequenceWindow, "m_frame") - 1
+                 Assert.InRange(shown, 1, 19)
+                 Assert.Equal(&HFFFF0000UI, Cells(playback)(shown \ 8, shown Mod 8))
+                 Assert.Single(Cells(playback).Cast(Of UInteger).Where(Function(c) c <> 0))
              End Sub)
     End Sub
 
