@@ -101,6 +101,25 @@ Public Class PlugInTests
     End Sub
 
     <Fact>
+    Public Sub StartupOnAProfileOpensAPlaybackWindowWithNoTimeline()
+        OnUi(Sub()
+                 Dim file As String = WriteSample(Sub(doc)
+                                                      Dim profile As XmlNode = doc.CreateElement("Profile")
+                                                      For Each part As String In {"Channels", "PlugInData"}
+                                                          profile.AppendChild(doc.DocumentElement.SelectSingleNode(part))
+                                                      Next
+                                                      doc.ReplaceChild(profile, doc.DocumentElement)
+                                                  End Sub)
+                 Dim host As HostWindow = HostWindow.Open(file)
+                 Pump()
+                 Assert.IsNotType(Of EventSequence)(host.Sequence)
+                 Dim playback As GridEditorPlayback = PlaybackOf(host)
+                 Assert.Equal("Matrix [1: 1..96] - Playback", playback.Text)
+                 Assert.Equal(0, GetField(Of MyCustomControls.ToolStripTrackBar)(playback, "timelineToolStripTrackBar").Maximum)
+             End Sub)
+    End Sub
+
+    <Fact>
     Public Sub EventShowsTheFrameInThePlaybackWindow()
         OnUi(Sub()
                  Dim host As HostWindow = OpenSample()
