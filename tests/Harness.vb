@@ -70,6 +70,21 @@ Friend Module Harness
         Return HostWindow.Open(WriteSample(change))
     End Function
 
+    ''' <summary>
+    ''' Opens the sample in the host and returns the playback window that its Startup opened.
+    ''' </summary>
+    Function OpenPlayback(Optional change As Action(Of XmlDocument) = Nothing) As GridEditorPlayback
+        Dim host As HostWindow = OpenSample(change)
+        Pump()
+        Dim playback As GridEditorPlayback = host.MdiChildren.OfType(Of GridEditorPlayback).Single
+        ' The window's timer finds the host's transport buttons and time label within a tick or two.
+        Dim clock As Stopwatch = Stopwatch.StartNew()
+        Do While GetField(Of ToolStripItem)(playback, "m_vixtime") Is Nothing AndAlso clock.ElapsedMilliseconds < 5000
+            Pump(20)
+        Loop
+        Return playback
+    End Function
+
     Function WriteSample(Optional change As Action(Of XmlDocument) = Nothing) As String
         Dim folder As String = Path.Combine(Path.GetTempPath(), "grid-" & Guid.NewGuid.ToString("N"))
         Directory.CreateDirectory(folder)

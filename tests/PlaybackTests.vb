@@ -7,23 +7,11 @@ Imports System.IO
 ''' </summary>
 Public Class PlaybackTests
 
-    Private Shared Function Open(Optional change As Action(Of XmlDocument) = Nothing) As GridEditorPlayback
-        Dim host As HostWindow = OpenSample(change)
-        Pump()
-        Dim playback As GridEditorPlayback = host.MdiChildren.OfType(Of GridEditorPlayback).Single
-        ' The window's timer finds the host's transport buttons and time label within a tick or two.
-        Dim clock As Stopwatch = Stopwatch.StartNew()
-        Do While GetField(Of ToolStripItem)(playback, "m_vixtime") Is Nothing AndAlso clock.ElapsedMilliseconds < 5000
-            Pump(20)
-        Loop
-        Return playback
-    End Function
-
     ''' <summary>
     ''' Opens the sample, pauses through the host's F7 and goes to the frame.
     ''' </summary>
     Private Shared Function OpenAt(frame As Integer, Optional change As Action(Of XmlDocument) = Nothing) As GridEditorPlayback
-        Dim playback As GridEditorPlayback = Open(change)
+        Dim playback As GridEditorPlayback = OpenPlayback(change)
         HostItem(playback, "F7").PerformClick()
         TypeFrame(playback, frame.ToString)
         Return playback
@@ -89,7 +77,7 @@ Public Class PlaybackTests
     Public Sub OpensOnTheSetupWithItsSavedWindowSettings()
         Dim playback As GridEditorPlayback = Nothing
         OnUi(Sub()
-                 playback = Open(Sub(doc)
+                 playback = OpenPlayback(Sub(doc)
                                      Dim grid As XmlNode = doc.SelectSingleNode("//PlugIn[@name='Grid Editor']")
                                      grid.SelectSingleNode("BackgroundImage").InnerText = doc.SelectSingleNode("//PlugIn[@name='Adjustable preview']/BackgroundImage").InnerText
                                      doc.SelectSingleNode("//GridEditor").InnerXml &= "<Playback><WindowSettings grid='1'><Location>30,40</Location><Size>400,250</Size><Scroll>0,0,0,0</Scroll><ShowNotes>False</ShowNotes></WindowSettings></Playback>"
@@ -110,7 +98,7 @@ Public Class PlaybackTests
     <Fact>
     Public Sub ShowsTheRunningSequenceLive()
         OnUi(Sub()
-                 Dim playback As GridEditorPlayback = Open()
+                 Dim playback As GridEditorPlayback = OpenPlayback()
                  HostItem(playback, "F8").PerformClick()
                  HostItem(playback, "F5").PerformClick()
                  Pump(400)
@@ -130,7 +118,7 @@ Public Class PlaybackTests
     <InlineData("RGWB", &HC8C86478UI)>
     Public Sub ColoursTheCellPerPixelType(type As String, expected As UInteger)
         OnUi(Sub()
-                 Dim playback As GridEditorPlayback = Open(Sub(doc) SetPixelType(doc, type))
+                 Dim playback As GridEditorPlayback = OpenPlayback(Sub(doc) SetPixelType(doc, type))
                  Dim values(95) As Byte
                  values(0) = 200
                  values(1) = 100
@@ -144,7 +132,7 @@ Public Class PlaybackTests
     <Fact>
     Public Sub RedirectOutputsShowsEachPixelWhereItsOutputGoes()
         OnUi(Sub()
-                 Dim playback As GridEditorPlayback = Open(Sub(doc)
+                 Dim playback As GridEditorPlayback = OpenPlayback(Sub(doc)
                                                                doc.SelectSingleNode("//PlugIn[@name='Grid Editor']/RedirectOutputs").InnerText = "True"
                                                                Dim channels As XmlNodeList = doc.SelectNodes("/Program/Channels/Channel")
                                                                For ch As Integer = 0 To 5
@@ -162,7 +150,7 @@ Public Class PlaybackTests
     <Fact>
     Public Sub TransportFollowsTheHost()
         OnUi(Sub()
-                 Dim playback As GridEditorPlayback = Open()
+                 Dim playback As GridEditorPlayback = OpenPlayback()
                  Dim state As Func(Of Integer) = Function() CInt(GetField(Of Object)(playback, "m_vixstate"))
                  Dim hostTimer As Timer = GetField(Of Timer)(CType(playback.MdiParent, HostWindow).SequenceWindow, "m_timer")
                  HostItem(playback, "F7").PerformClick()
@@ -247,7 +235,7 @@ Public Class PlaybackTests
     <InlineData("", -1)>
     Public Sub ParsesTimesAndFrameNumbers(typed As String, expected As Integer)
         OnUi(Sub()
-                 Dim playback As GridEditorPlayback = Open()
+                 Dim playback As GridEditorPlayback = OpenPlayback()
                  Assert.Equal(expected, CallMethod(playback, "Time2Frame", typed))
                  If expected >= 0 AndAlso Not typed.Contains("?") Then
                      Assert.Equal(expected, CallMethod(playback, "Time2Frame", CallMethod(playback, "Frame2Time", expected)))
@@ -319,7 +307,7 @@ Public Class PlaybackTests
     <Fact>
     Public Sub GradientRisesInTheFirstHalfAndFallsInTheSecond()
         OnUi(Sub()
-                 Dim playback As GridEditorPlayback = Open()
+                 Dim playback As GridEditorPlayback = OpenPlayback()
                  SetField(playback, "m_gradstartcolor", Color.FromArgb(200, 0, 100))
                  SetField(playback, "m_gradstartframe", 10)
                  SetField(playback, "m_gradlen", 10)
@@ -379,7 +367,7 @@ Public Class PlaybackTests
     <InlineData(59, 40)>
     Public Sub ShowsTheNoteAtOrBeforeTheFrame(at As Integer, expected As Integer)
         OnUi(Sub()
-                 Dim playback As GridEditorPlayback = Open(Sub(doc) doc.SelectSingleNode("//Notes").InnerXml &= "<Note time='0:02.000' frame='40' grid='1'>dark</Note>")
+                 Dim playback As GridEditorPlayback = OpenPlayback(Sub(doc) doc.SelectSingleNode("//Notes").InnerXml &= "<Note time='0:02.000' frame='40' grid='1'>dark</Note>")
                  Assert.Equal(expected, CallMethod(playback, "FindPreviousNoteFrame", at))
              End Sub)
     End Sub
@@ -387,7 +375,7 @@ Public Class PlaybackTests
     <Fact>
     Public Sub DirtyJoinsTheChangeDescriptions()
         OnUi(Sub()
-                 Dim playback As GridEditorPlayback = Open()
+                 Dim playback As GridEditorPlayback = OpenPlayback()
                  CallMethod(playback, "Dirty", New Object() {Nothing})
                  Assert.Equal(DialogResult.No, GetField(Of DialogResult)(playback, "m_dirty"))
                  For Each change As String In {"notes", "channel data (mouse)", "channel data (cut)", "window state (move)"}

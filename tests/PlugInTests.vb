@@ -9,10 +9,6 @@ Public Class PlugInTests
         Return CType(host.PlugIns.Keys.Single, VixenGridEditorPlugin)
     End Function
 
-    Private Shared Function PlaybackOf(host As HostWindow) As GridEditorPlayback
-        Return host.MdiChildren.OfType(Of GridEditorPlayback).Single
-    End Function
-
     Private Shared Function LogOf(host As HostWindow) As String
         Return Path.Combine(Path.GetDirectoryName(host.Sequence.FileName), "grid.log")
     End Function
@@ -52,10 +48,9 @@ Public Class PlugInTests
     Public Sub InitializeWarnsOfARangePastTheChannelsAndCapsIt()
         OnUi(Sub()
                  Dialogs.Expect(Reply(DialogResult.OK, "configured to use 97 channels, but there are only 96 available"))
-                 Dim host As HostWindow = OpenSample(Sub(doc) doc.SelectSingleNode("//PlugIn[@name='Grid Editor']").Attributes("to").Value = "97")
-                 Assert.Equal(95, GetField(Of Integer)(PlugInOf(host), "m_endChannel"))
-                 Pump()
-                 Assert.Contains("Matrix [1: 1..96]", PlaybackOf(host).Text)
+                 Dim playback As GridEditorPlayback = OpenPlayback(Sub(doc) doc.SelectSingleNode("//PlugIn[@name='Grid Editor']").Attributes("to").Value = "97")
+                 Assert.Equal(95, GetField(Of Integer)(PlugInOf(CType(playback.MdiParent, HostWindow)), "m_endChannel"))
+                 Assert.Contains("Matrix [1: 1..96]", playback.Text)
              End Sub)
     End Sub
 
@@ -91,10 +86,8 @@ Public Class PlugInTests
     <Fact>
     Public Sub StartupOpensThePlaybackWindowInTheHost()
         OnUi(Sub()
-                 Dim host As HostWindow = OpenSample()
-                 Pump()
-                 Dim playback As GridEditorPlayback = PlaybackOf(host)
-                 Assert.Same(host, playback.MdiParent)
+                 Dim playback As GridEditorPlayback = OpenPlayback()
+                 Assert.IsType(Of HostWindow)(playback.MdiParent)
                  Assert.True(playback.Visible)
                  Assert.Equal("Matrix [1: 1..96] - Playback", playback.Text)
              End Sub)
@@ -103,17 +96,14 @@ Public Class PlugInTests
     <Fact>
     Public Sub StartupOnAProfileOpensAPlaybackWindowWithNoTimeline()
         OnUi(Sub()
-                 Dim file As String = WriteSample(Sub(doc)
+                 Dim playback As GridEditorPlayback = OpenPlayback(Sub(doc)
                                                       Dim profile As XmlNode = doc.CreateElement("Profile")
                                                       For Each part As String In {"Channels", "PlugInData"}
                                                           profile.AppendChild(doc.DocumentElement.SelectSingleNode(part))
                                                       Next
                                                       doc.ReplaceChild(profile, doc.DocumentElement)
                                                   End Sub)
-                 Dim host As HostWindow = HostWindow.Open(file)
-                 Pump()
-                 Assert.IsNotType(Of EventSequence)(host.Sequence)
-                 Dim playback As GridEditorPlayback = PlaybackOf(host)
+                 Assert.IsNotType(Of EventSequence)(CType(playback.MdiParent, HostWindow).Sequence)
                  Assert.Equal("Matrix [1: 1..96] - Playback", playback.Text)
                  Assert.Equal(0, GetField(Of MyCustomControls.ToolStripTrackBar)(playback, "timelineToolStripTrackBar").Maximum)
              End Sub)
@@ -122,13 +112,12 @@ Public Class PlugInTests
     <Fact>
     Public Sub EventShowsTheFrameInThePlaybackWindow()
         OnUi(Sub()
-                 Dim host As HostWindow = OpenSample()
-                 Pump()
+                 Dim playback As GridEditorPlayback = OpenPlayback()
                  Dim values(95) As Byte
                  values(3 * 9) = 200         ' red of the pixel at column 1, row 1
                  values(3 * 9 + 2) = 100     ' its blue
-                 PlugInOf(host).Event(values)
-                 Dim cells As UInteger(,) = GetField(Of UInteger(,))(PlaybackOf(host), "m_bkgImageBuffer")
+                 PlugInOf(CType(playback.MdiParent, HostWindow)).Event(values)
+                 Dim cells As UInteger(,) = GetField(Of UInteger(,))(playback, "m_bkgImageBuffer")
                  Assert.Equal(&HC8C80064UI, cells(1, 1))
                  Assert.Equal(0UI, cells(0, 0))
              End Sub)
@@ -137,9 +126,8 @@ Public Class PlugInTests
     <Fact>
     Public Sub ShutdownAsksToSaveAndClosesThePlaybackWindow()
         OnUi(Sub()
-                 Dim host As HostWindow = OpenSample()
-                 Pump()
-                 Dim playback As GridEditorPlayback = PlaybackOf(host)
+                 Dim playback As GridEditorPlayback = OpenPlayback()
+                 Dim host As HostWindow = CType(playback.MdiParent, HostWindow)
                  Dialogs.Expect(Reply(DialogResult.No, "Save"))
                  host.SequenceWindow.Close()
                  Assert.True(playback.IsDisposed)
