@@ -71,10 +71,13 @@ Friend Module Harness
     End Function
 
     ''' <summary>
-    ''' Opens the sample in the host and returns the playback window that its Startup opened.
+    ''' Opens the sample in the host, plays it and returns the playback window that its Startup
+    ''' opened.
     ''' </summary>
     Function OpenPlayback(Optional change As Action(Of XmlDocument) = Nothing) As GridEditorPlayback
         Dim host As HostWindow = OpenSample(change)
+        Pump()
+        HostItem(host, "F5").PerformClick()
         Pump()
         Dim playback As GridEditorPlayback = host.MdiChildren.OfType(Of GridEditorPlayback).Single
         ' The window's timer finds the host's transport buttons and time label within a tick or two.
@@ -83,6 +86,13 @@ Friend Module Harness
             Pump(20)
         Loop
         Return playback
+    End Function
+
+    ''' <summary>
+    ''' The item of the host's sequence window whose text holds the key, such as "F5".
+    ''' </summary>
+    Function HostItem(host As HostWindow, key As String) As ToolStripItem
+        Return Descendants(host.SequenceWindow).OfType(Of ToolStrip).SelectMany(Function(s) s.Items.Cast(Of ToolStripItem)).First(Function(i) i.Text.Contains(key))
     End Function
 
     Function WriteSample(Optional change As Action(Of XmlDocument) = Nothing) As String

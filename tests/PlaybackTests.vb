@@ -18,7 +18,7 @@ Public Class PlaybackTests
     End Function
 
     Private Shared Function HostItem(playback As GridEditorPlayback, key As String) As ToolStripItem
-        Return Descendants(CType(playback.MdiParent, HostWindow).SequenceWindow).OfType(Of ToolStrip).SelectMany(Function(s) s.Items.Cast(Of ToolStripItem)).First(Function(i) i.Text.Contains(key))
+        Return Harness.HostItem(CType(playback.MdiParent, HostWindow), key)
     End Function
 
     Private Shared Function SequenceOf(playback As GridEditorPlayback) As EventSequence
@@ -96,17 +96,24 @@ Public Class PlaybackTests
     End Sub
 
     <Fact>
-    Public Sub ShowsTheRunningSequenceLive()
+    Public Sub ShowsTheRunningSequenceLiveUntilItsEnd()
         OnUi(Sub()
                  Dim playback As GridEditorPlayback = OpenPlayback()
-                 HostItem(playback, "F8").PerformClick()
-                 HostItem(playback, "F5").PerformClick()
+                 Dim host As HostWindow = CType(playback.MdiParent, HostWindow)
                  Pump(400)
                  ' The last frame sent, one of 0-19, lights just its own pixel red.
-                 Dim shown As Integer = GetField(Of Integer)(CType(playback.MdiParent, HostWindow).SequenceWindow, "m_frame") - 1
+                 Dim shown As Integer = GetField(Of Integer)(host.SequenceWindow, "m_frame") - 1
                  Assert.InRange(shown, 1, 19)
                  Assert.Equal(&HFFFF0000UI, Cells(playback)(shown \ 8, shown Mod 8))
                  Assert.Single(Cells(playback).Cast(Of UInteger).Where(Function(c) c <> 0))
+                 ' At the end the host stops, and the playback window asks and closes.
+                 Dialogs.Expect(Reply(DialogResult.No, "Save"))
+                 Dim clock As Stopwatch = Stopwatch.StartNew()
+                 Do Until playback.IsDisposed OrElse clock.ElapsedMilliseconds > 15000
+                     Pump(50)
+                 Loop
+                 Assert.True(playback.IsDisposed)
+                 Assert.Equal("0:00", Harness.HostItem(host, "0:").Text)
              End Sub)
     End Sub
 
@@ -161,11 +168,16 @@ Public Class PlaybackTests
                  Click(playback, "playPauseToolStripButton")
                  Assert.Equal(1, state())
                  Assert.False(hostTimer.Enabled)
-                 HostItem(playback, "F8").PerformClick()
-                 Assert.Equal(2, state())
                  Dim time As ToolStripItem = HostItem(playback, "0:")
                  time.Text = "0:02"
                  Assert.Equal(GetField(Of Stopwatch)(playback, "m_stopwatch").ElapsedMilliseconds - 2000, GetField(Of Long)(playback, "m_adjtime"))
+                 ' Stopping from Pause: the window clicks the host's Play and Stop, then closes.
+                 Dialogs.Expect(Reply(DialogResult.No, "Save"))
+                 HostItem(playback, "F8").PerformClick()
+                 Assert.Equal(2, state())
+                 Pump()
+                 Assert.True(playback.IsDisposed)
+                 Assert.False(hostTimer.Enabled)
              End Sub)
     End Sub
 

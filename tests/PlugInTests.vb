@@ -47,7 +47,9 @@ Public Class PlugInTests
     <Fact>
     Public Sub InitializeWarnsOfARangePastTheChannelsAndCapsIt()
         OnUi(Sub()
-                 Dialogs.Expect(Reply(DialogResult.OK, "configured to use 97 channels, but there are only 96 available"))
+                 ' Once on opening, once on Play.
+                 Dialogs.Expect(Reply(DialogResult.OK, "configured to use 97 channels, but there are only 96 available"),
+                                Reply(DialogResult.OK, "configured to use 97 channels, but there are only 96 available"))
                  Dim playback As GridEditorPlayback = OpenPlayback(Sub(doc) doc.SelectSingleNode("//PlugIn[@name='Grid Editor']").Attributes("to").Value = "97")
                  Assert.Equal(95, GetField(Of Integer)(PlugInOf(CType(playback.MdiParent, HostWindow)), "m_endChannel"))
                  Assert.Contains("Matrix [1: 1..96]", playback.Text)
@@ -55,7 +57,7 @@ Public Class PlugInTests
     End Sub
 
     <Fact>
-    Public Sub SetupOpensTheDialogOnTheChannelRange()
+    Public Sub SetupOpensTheDialogOnTheChannelRangeOfANewGrid()
         OnUi(Sub()
                  Dim caption As String = Nothing
                  Dialogs.Expect(Reply(DialogResult.OK, "start 0, end 95, configured channels 96, available channels 96"),
@@ -63,7 +65,10 @@ Public Class PlugInTests
                                                               caption = dialog.Text
                                                               dialog.Close()
                                                           End Sub))
-                 OpenSample().MainMenuStrip.Items(0).PerformClick()
+                 OpenSample(Sub(doc)
+                                Dim node As XmlNode = doc.SelectSingleNode("//PlugIn[@name='Grid Editor']")
+                                node.RemoveChild(node.SelectSingleNode("Display"))
+                            End Sub).MainMenuStrip.Items(0).PerformClick()
                  Assert.Equal("Matrix [1..96] - Setup", caption)
              End Sub)
     End Sub
@@ -71,15 +76,15 @@ Public Class PlugInTests
     <Fact>
     Public Sub SetupRefusesASequenceWithNoChannels()
         OnUi(Sub()
+                 ' Setup initializes again, so the warning comes twice.
                  Dialogs.Expect(Reply(DialogResult.OK, "Not enough channels"),
+                                Reply(DialogResult.OK, "Not enough channels"),
                                 Reply(DialogResult.OK, "The item you are trying to create a preview for has no channels."))
                  Dim host As HostWindow = OpenSample(Sub(doc)
                                                          doc.SelectSingleNode("/Program/Channels").RemoveAll()
                                                          doc.SelectSingleNode("/Program/EventValues").InnerText = String.Empty
                                                      End Sub)
                  host.MainMenuStrip.Items(0).PerformClick()
-                 Pump()
-                 Assert.Empty(host.MdiChildren.OfType(Of GridEditorPlayback))
              End Sub)
     End Sub
 
@@ -124,14 +129,19 @@ Public Class PlugInTests
     End Sub
 
     <Fact>
-    Public Sub ShutdownAsksToSaveAndClosesThePlaybackWindow()
+    Public Sub StopShutsDownThePlaybackWindowWhichAsksToSave()
         OnUi(Sub()
                  Dim playback As GridEditorPlayback = OpenPlayback()
                  Dim host As HostWindow = CType(playback.MdiParent, HostWindow)
+                 Dim before As String = File.ReadAllText(host.Sequence.FileName)
+                 CType(host.Sequence, EventSequence).EventValues(0, 50) = 99
                  Dialogs.Expect(Reply(DialogResult.No, "Save"))
-                 host.SequenceWindow.Close()
+                 HostItem(host, "F8").PerformClick()
+                 Pump()
                  Assert.True(playback.IsDisposed)
-                 Assert.Empty(host.MdiChildren)
+                 Assert.Equal({host.SequenceWindow}, host.MdiChildren)
+                 ' No leaves the file as it was.
+                 Assert.Equal(before, File.ReadAllText(host.Sequence.FileName))
              End Sub)
     End Sub
 
@@ -140,8 +150,13 @@ Public Class PlugInTests
         OnUi(Sub()
                  Dialogs.Expect(Reply(DialogResult.OK, "(error 91 in Initialize)"))
                  Dim host As HostWindow = OpenSample(Sub(doc) doc.SelectSingleNode("//PlugIn[@name='Grid Editor']").Attributes.RemoveNamedItem("from"))
+                 ' Play initializes again; the node gets no frames and the host plays on.
+                 Dialogs.Expect(Reply(DialogResult.OK, "(error 91 in Initialize)"))
+                 HostItem(host, "F5").PerformClick()
+                 Pump(300)
+                 Assert.InRange(GetField(Of Integer)(host.SequenceWindow, "m_frame"), 1, 59)
                  Dialogs.Expect(Reply(DialogResult.No, "Save"))
-                 host.Close()
+                 HostItem(host, "F8").PerformClick()
                  Pump(300)
                  Dim log As String = File.ReadAllText(LogOf(host))
                  Assert.Contains("ERROR: Object reference not set to an instance of an object (error 91 in Initialize)", log)

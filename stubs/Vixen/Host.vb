@@ -31,7 +31,7 @@ Public Class HostWindow
     ''' <summary>
     ''' Opens the file (root Program: a sequence; root Profile: a profile), loads the plug-in
     ''' assembly beside this program, initializes a plug-in for each of its PlugIn nodes and shows
-    ''' the window.
+    ''' the window. Nothing is started until Play.
     ''' </summary>
     Public Shared Function Open(fileName As String) As HostWindow
         Dim host As New HostWindow(fileName)
@@ -61,8 +61,17 @@ Public Class HostWindow
         For Each node As XmlNode In Sequence.PlugInData.SelectNodes("PlugIn")
             Dim plugIn As IEventDrivenOutputPlugIn = CType(Activator.CreateInstance(plugInType), IEventDrivenOutputPlugIn)
             If node.Attributes("name").Value <> plugIn.Name Then Continue For
-            plugIn.Initialize(Sequence, New SetupData, node)
             PlugIns.Add(plugIn, node)
+        Next
+        InitializePlugIns()
+    End Sub
+
+    ''' <summary>
+    ''' Initializes each plug-in on its node: on opening, before each run and before Setup.
+    ''' </summary>
+    Public Sub InitializePlugIns()
+        For Each plugIn As KeyValuePair(Of IEventDrivenOutputPlugIn, XmlNode) In PlugIns
+            plugIn.Key.Initialize(Sequence, New SetupData, plugIn.Value)
         Next
     End Sub
 
@@ -76,6 +85,7 @@ Public Class HostWindow
     ''' Runs each plug-in's setup, then saves what the setups wrote into their nodes.
     ''' </summary>
     Private Sub SetupPlugIns(sender As Object, e As EventArgs)
+        InitializePlugIns()
         For Each plugIn As IEventDrivenOutputPlugIn In PlugIns.Keys
             plugIn.Setup()
         Next
@@ -103,8 +113,9 @@ End Class
 
 ''' <summary>
 ''' The sequence window: transport buttons (F5 play, F6 play from here, F7 pause, F8 stop) and
-''' the execution point as m:ss. Playing sends each frame to the plug-ins on a UI-thread timer.
-''' Opening it starts the plug-ins; closing it shuts them down and saves the file.
+''' the execution point as m:ss. Play while stopped initializes and starts the plug-ins, then
+''' sends each frame to them on a UI-thread timer; Stop, the end of the sequence or closing the
+''' window shuts them down.
 ''' </summary>
 Public Class SequenceWindow
     Inherits Form
@@ -112,7 +123,12 @@ Public Class SequenceWindow
     Private ReadOnly m_host As HostWindow
     Private ReadOnly m_timer As New Timer
     Private ReadOnly m_time As New ToolStripLabel("0:00")
+    Private ReadOnly m_stop As ToolStripItem
     Private m_frame As Integer
+    ''' <summary>
+    ''' True from Play while stopped until the plug-ins are shut down.
+    ''' </summary>
+    Private m_running As Boolean
 
     Public Sub New(host As HostWindow)
         m_host = host
@@ -127,7 +143,7 @@ Public Class SequenceWindow
         execution.Items.Add("Play (F5)", Nothing, AddressOf Play)
         execution.Items.Add("Play from here (F6)", Nothing, AddressOf Play)
         execution.Items.Add("Pause (F7)", Nothing, AddressOf Pause)
-        execution.Items.Add("Stop (F8)", Nothing, AddressOf [Stop])
+        m_stop = execution.Items.Add("Stop (F8)", Nothing, AddressOf [Stop])
         Dim position As New ToolStrip With {.Name = "ToolStripText"}
         position.Items.Add(New ToolStripLabel("Execution point:"))
         position.Items.Add(m_time)
@@ -140,23 +156,23 @@ Public Class SequenceWindow
         AddHandler m_timer.Tick, AddressOf SendFrame
     End Sub
 
-    Protected Overrides Sub OnShown(e As EventArgs)
-        MyBase.OnShown(e)
-        For Each plugIn As IEventDrivenOutputPlugIn In m_host.PlugIns.Keys
-            plugIn.Startup()
-        Next
-    End Sub
-
     Protected Overrides Sub OnFormClosing(e As FormClosingEventArgs)
         MyBase.OnFormClosing(e)
         m_timer.Stop()
-        For Each plugIn As IEventDrivenOutputPlugIn In m_host.PlugIns.Keys
-            plugIn.Shutdown()
-        Next
-        m_host.Sequence.Save()
+        Shutdown()
     End Sub
 
+    ''' <summary>
+    ''' While stopped, initializes and starts each plug-in; then plays on (or resumes).
+    ''' </summary>
     Private Sub Play(sender As Object, e As EventArgs)
+        If Not m_running Then
+            m_running = True
+            m_host.InitializePlugIns()
+            For Each plugIn As IEventDrivenOutputPlugIn In m_host.PlugIns.Keys
+                plugIn.Startup()
+            Next
+        End If
         If TypeOf m_host.Sequence Is EventSequence Then m_timer.Start()
     End Sub
 
@@ -164,24 +180,40 @@ Public Class SequenceWindow
         m_timer.Stop()
     End Sub
 
+    ''' <summary>
+    ''' Stops the frames and goes back to 0:00; the plug-ins are shut down once every handler of
+    ''' this click has run, since the playback window handles it too.
+    ''' </summary>
     Private Sub [Stop](sender As Object, e As EventArgs)
         m_timer.Stop()
         ShowFrame(0)
+        If m_running Then BeginInvoke(New MethodInvoker(AddressOf Shutdown))
+    End Sub
+
+    Private Sub Shutdown()
+        If Not m_running Then Return
+        m_running = False
+        For Each plugIn As IEventDrivenOutputPlugIn In m_host.PlugIns.Keys
+            plugIn.Shutdown()
+        Next
     End Sub
 
     ''' <summary>
     ''' Sends the current frame's values of each plug-in's from..to channels (1-based, capped at
-    ''' the channel count), then moves on a frame; after the last frame it stops.
+    ''' the channel count; none where they are unreadable), then moves on a frame; after the last
+    ''' frame it clicks Stop.
     ''' </summary>
     Private Sub SendFrame(sender As Object, e As EventArgs)
         Dim sequence As EventSequence = CType(m_host.Sequence, EventSequence)
         If m_frame >= sequence.TotalEventPeriods Then
-            [Stop](sender, e)
+            m_stop.PerformClick()
             Return
         End If
         For Each plugIn As KeyValuePair(Of IEventDrivenOutputPlugIn, XmlNode) In m_host.PlugIns
-            Dim first As Integer = Integer.Parse(plugIn.Value.Attributes("from").Value) - 1
-            Dim last As Integer = Math.Min(Integer.Parse(plugIn.Value.Attributes("to").Value), sequence.ChannelCount) - 1
+            Dim first, last As Integer
+            If Not Integer.TryParse(plugIn.Value.Attributes("from")?.Value, first) OrElse Not Integer.TryParse(plugIn.Value.Attributes("to")?.Value, last) Then Continue For
+            first -= 1
+            last = Math.Min(last, sequence.ChannelCount) - 1
             Dim values(Math.Max(last - first, -1)) As Byte
             For ch As Integer = first To last
                 values(ch - first) = sequence.EventValues(ch, m_frame)
