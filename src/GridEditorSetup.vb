@@ -771,6 +771,7 @@ L0:     '###10### Throws an error up the call stack
         ' The picture box takes the image's pixel size, so the grid becomes image width \ pitch
         ' cells.
         Me.SetPictureBoxSize(bmp.Width, bmp.Height)
+        Me.UpdateSizeUI()
         Me.SetBackground(bmp)
         Me.SetBrightness(0)
 
@@ -920,6 +921,8 @@ L0:     '###10### Throws an error up the call stack
 
         Else
             Me.SetPictureBoxSize(newwidth, newheight)
+            ' Writes the size back, so unreadable text never stays in the box.
+            Me.UpdateSizeUI()
         End If
 
         '##NOTE: this *must* come after updatesizeui call (otherwise references
@@ -1302,7 +1305,7 @@ L0:     '###10### Throws an error up the call stack
 
     ''' <summary>
     ''' Returns the report text. Builds a new map and swaps it in. Each shifted cell is clamped at 0
-    ''' and at the picture box width and height, so cells pushed past an edge collapse onto one key,
+    ''' and at the grid's last column and row, so cells pushed past an edge collapse onto one key,
     ''' and the duplicates stay in the list.
     ''' </summary>
     Private Function ShiftBitmaps(ByVal which As Integer, ByVal xofs As Integer, ByVal yofs As Integer) As String
@@ -1313,8 +1316,8 @@ L0:     '###10### Throws an error up the call stack
             chdesc = String.Format("channel '{0}'", m_channels(which).Name)
         End If
 
-        w = Me.pictureBoxSetupGrid.Width
-        h = Me.pictureBoxSetupGrid.Height
+        w = Me.pictureBoxSetupGrid.Width \ (m_cellSize + 1)
+        h = Me.pictureBoxSetupGrid.Height \ (m_cellSize + 1)
         DebugMsg("shift: w " & w & ", h " & h)
 
         Dim numpix As Integer = 0

@@ -158,6 +158,12 @@ Public Class SetupTests
                          CallMethod(resolution, "OnLostFocus", EventArgs.Empty)
                          Assert.Equal(New Size(90, 54), Picture(dialog).Size)
                          Assert.Equal("3,1 | 4,1", Cells(dialog, 2))
+                         ' Unreadable text keeps the size, and the box shows it again.
+                         Dialogs.Expect(Enter("0, 0"), Reply(DialogResult.OK, "Preview bitmaps NOT shifted."))
+                         resolution.Text = "abc"
+                         CallMethod(resolution, "OnLostFocus", EventArgs.Empty)
+                         Assert.Equal(New Size(90, 54), Picture(dialog).Size)
+                         Assert.Equal("10 x 6", resolution.Text)
                          GetField(Of Button)(dialog, "buttonCancel").PerformClick()
                      End Sub)
     End Sub
@@ -233,6 +239,7 @@ Public Class SetupTests
                          Dialogs.Expect(ChooseFile(Path.Combine(folder, "in.png")))
                          Click(dialog, "fromFileToolStripMenuItem")
                          Assert.Equal(New Size(45, 27), Picture(dialog).Size)
+                         Assert.Equal("5 x 3", GetField(Of ToolStripItem)(dialog, "resolutionToolStripTextBox").Text)
                          Dialogs.Expect(ChooseFile(Path.Combine(folder, "out")), Reply(DialogResult.OK, "File saved."))
                          Click(dialog, "savetoFileToolStripMenuItem")
                          Assert.True(File.Exists(Path.Combine(folder, "out.jpg")))
@@ -372,7 +379,9 @@ Public Class SetupTests
         RunSetupOnUi(Sub(dialog)
                          Dim report As String = CStr(CallMethod(dialog, "ShiftBitmaps", -1, -3, 100))
                          Assert.Equal("32 pixels in all channels Preview bitmap shifted by x -3, y +100", report)
-                         Assert.Equal("0,35 | 0,35 | 0,35 | 0,35 | 1,35", Cells(dialog, 5))
+                         Assert.Equal("0,3 | 0,3 | 0,3 | 0,3 | 1,3", Cells(dialog, 5))
+                         CallMethod(dialog, "ShiftBitmaps", -1, 100, -100)
+                         Assert.Equal("7,0 | 7,0", Cells(dialog, 2))
                          GetField(Of Button)(dialog, "buttonCancel").PerformClick()
                      End Sub)
     End Sub
