@@ -1,5 +1,5 @@
 ''' <summary>
-''' SortedList that keeps its keys as an array, rebuilt only after Add.
+''' SortedList that keeps its keys as an array, rebuilt only after Add or Remove.
 ''' </summary>
 Public Class FixedupSortedList(Of TKey, TValue)
     Inherits SortedList(Of TKey, TValue)
@@ -15,7 +15,7 @@ Public Class FixedupSortedList(Of TKey, TValue)
     End Sub
 
     ''' <summary>
-    ''' Only this Add marks the array stale. Calls through a SortedList reference, Remove, Clear
+    ''' Only this Add and Remove mark the array stale. Calls through a SortedList reference, Clear
     ''' or the indexer leave it as it was.
     ''' </summary>
     Public Overloads Sub Add(ByVal key As TKey, ByVal value As TValue)
@@ -24,6 +24,13 @@ Public Class FixedupSortedList(Of TKey, TValue)
         Me.m_dirty = True
 
     End Sub
+
+    Public Overloads Function Remove(ByVal key As TKey) As Boolean
+
+        Me.m_dirty = True
+        Return MyBase.Remove(key)
+
+    End Function
 
     Public Function KeyArray() As TKey()
 
@@ -39,7 +46,7 @@ Public Class FixedupSortedList(Of TKey, TValue)
             Next
             Me.m_dirty = False
         End If
-        ' The same array instance is returned until the next Add through this class.
+        ' The same array instance is returned until the next Add or Remove through this class.
         Return Me.m_keys
 
     End Function

@@ -128,7 +128,7 @@ Partial Public Class GridEditorPlayback
                     chinx -= (chinx Mod Math.Min(m_chwidth, 4))
                 End If
                 If reorder Then ' reorder according to playback order
-                    chinx = channels(chinx).OutputChannel ' redirect data stream according to user preference
+                    chinx = channels(chinx + m_startChannel).OutputChannel - m_startChannel ' redirect data stream according to user preference
                 End If
                 ' Debug output is limited to the first 10 channels of the range.
                 If cnum < m_startChannel + 10 Then

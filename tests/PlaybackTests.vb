@@ -137,19 +137,22 @@ Public Class PlaybackTests
     End Sub
 
     <Fact>
-    Public Sub RedirectOutputsShowsEachPixelWhereItsOutputGoes()
+    Public Sub RedirectOutputsShowsEachPixelWhereItsOutputGoesOnARange()
         OnUi(Sub()
+                 ' From channel 4 on, pixels 1 and 2 (channels 4-6 and 7-9) swap their outputs.
                  Dim playback As GridEditorPlayback = OpenPlayback(Sub(doc)
-                                                               doc.SelectSingleNode("//PlugIn[@name='Grid Editor']/RedirectOutputs").InnerText = "True"
+                                                               Dim grid As XmlNode = doc.SelectSingleNode("//PlugIn[@name='Grid Editor']")
+                                                               grid.SelectSingleNode("RedirectOutputs").InnerText = "True"
+                                                               grid.Attributes("from").Value = "4"
                                                                Dim channels As XmlNodeList = doc.SelectNodes("/Program/Channels/Channel")
-                                                               For ch As Integer = 0 To 5
-                                                                   channels(ch).Attributes("output").Value = ((ch + 3) Mod 6).ToString
+                                                               For ch As Integer = 3 To 8
+                                                                   channels(ch).Attributes("output").Value = ((ch Mod 6) + 3).ToString
                                                                Next
                                                            End Sub)
-                 Dim values(95) As Byte
-                 values(3) = 255
+                 Dim values(92) As Byte
+                 values(0) = 255
                  playback.UpdateWith(values)
-                 Assert.Equal(&HFFFF0000UI, Cells(playback)(0, 0))
+                 Assert.Equal(&HFFFF0000UI, Cells(playback)(0, 2))
                  Assert.Equal(0UI, Cells(playback)(0, 1))
              End Sub)
     End Sub
@@ -368,6 +371,29 @@ Public Class PlaybackTests
                  Assert.Null(notes.SelectSingleNode("Note[@time='0:01.500']"))
                  Click(playback, "notesToolStripButton")
                  Assert.False(box.Visible)
+             End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ShowsTheRightNoteAfterARemoval()
+        OnUi(Sub()
+                 Dim playback As GridEditorPlayback = OpenAt(15, Sub(doc) doc.SelectSingleNode("//Notes").InnerXml &= "<Note time='0:00.750' frame='15' grid='1'>intro</Note><Note time='0:01.250' frame='25' grid='1'>quarter</Note>")
+                 EditNote(playback, "")
+                 TypeFrame(playback, "22")
+                 Assert.Equal("@20: all pixels green", GetField(Of TextBox)(playback, "notesTextBox").Text)
+             End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ReturnInTheNotesBoxKeepsTheNote()
+        OnUi(Sub()
+                 Dim playback As GridEditorPlayback = OpenAt(30)
+                 Dim box As TextBox = GetField(Of TextBox)(playback, "notesTextBox")
+                 box.Text = "verse"
+                 ' The carriage return as the box receives it from the keyboard (WM_CHAR).
+                 CallMethod(box, "WndProc", Message.Create(box.Handle, &H102, New IntPtr(13), IntPtr.Zero))
+                 CallMethod(box, "OnLeave", EventArgs.Empty)
+                 Assert.Equal("@30: verse", box.Text)
              End Sub)
     End Sub
 

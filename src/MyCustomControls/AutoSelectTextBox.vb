@@ -88,11 +88,13 @@ Namespace MyCustomControls
 
         Private Sub oncr(sender As Object, e As KeyPressEventArgs) Handles Me.KeyPress
             ' Only a carriage return in a box with AcceptsReturn False goes on; running the leave
-            ' logic then the entry logic commits the edit as if focus had moved.
+            ' logic then the entry logic commits the edit as if focus had moved, and the key is
+            ' handled so that the box does not replace the selected text with it.
             If Not (CStr(e.KeyChar) = ControlChars.Cr) Or AcceptsReturn Then Exit Sub
             ' we need to leave the field or else it beeps (annoyingly)
             finish_edit(sender:=sender, e:=e)
             start_edit(sender:=sender, e:=e)
+            e.Handled = True
         End Sub
     End Class
 
