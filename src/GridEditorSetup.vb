@@ -219,7 +219,7 @@ L0:     '###10### Throws an error up the call stack
             Dim y As Integer = e.Y \ (m_cellSize + 1)
 
             '## don't bother if we're in an area larger than the picture box
-            If ((x >= Me.pictureBoxSetupGrid.Width) Or (y >= Me.pictureBoxSetupGrid.Height)) Then
+            If ((x >= Me.pictureBoxSetupGrid.Width \ (m_cellSize + 1)) Or (y >= Me.pictureBoxSetupGrid.Height \ (m_cellSize + 1))) Then
                 Exit Sub
             End If
 

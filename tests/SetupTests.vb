@@ -107,6 +107,8 @@ Public Class SetupTests
         RunSetupOnUi(Sub(dialog)
                          Click(dialog, "rectToolStripMenuItem")
                          Combo(dialog).SelectedIndex = 4
+                         ' Column 8 is past the grid's last: nothing is mapped there.
+                         MouseAt(dialog, "OnMouseDown", MouseButtons.Left, 8, 0)
                          MouseAt(dialog, "OnMouseDown", MouseButtons.Left, 6, 3)
                          MouseAt(dialog, "OnMouseMove", MouseButtons.None, 6, 3)
                          Assert.Equal("Matrix [4,0 R, G, B] #13-15, Matrix [6,3 R, G, B] #91-93", GetField(Of Label)(dialog, "labelChannel").Text)
