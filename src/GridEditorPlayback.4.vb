@@ -104,7 +104,7 @@ Partial Public Class GridEditorPlayback
     Private Sub framenavKeys_Click(ByVal sender As Object, ByVal kea As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         If m_vixstate <> PlaybackState.Paused Then Return
         ' Left/Right and Ctrl+C/V/X are left to the text boxes while they have focus.
-        If ActiveControl.Name = "notesTextBox" Or ActiveControl.Name = "currentFrameToolStripTextBox" Then Return
+        If notesTextBox.Focused Or currentFrameToolStripTextBox.Focused Then Return
 
         Select Case kea.KeyCode
             Case Keys.Left

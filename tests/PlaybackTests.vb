@@ -39,6 +39,15 @@ Public Class PlaybackTests
         CallMethod(box, "OnKeyPress", New KeyPressEventArgs(ChrW(13)))
     End Sub
 
+    ''' <summary>
+    ''' Presses the keys on the X server (xdotool's names), as the keyboard sends them to the
+    ''' control that has the focus.
+    ''' </summary>
+    Private Shared Sub PressKeys(playback As GridEditorPlayback, keys As String)
+        Process.Start("xdotool", "key --window " & playback.Handle.ToInt64 & " " & keys).WaitForExit()
+        Pump()
+    End Sub
+
     Private Shared Function Frame(playback As GridEditorPlayback) As Integer
         Return GetField(Of Integer)(playback, "m_curframe")
     End Function
@@ -200,14 +209,24 @@ Public Class PlaybackTests
                  Assert.Equal(9, Frame(playback))
                  Click(playback, "firstFrameToolStripButton")
                  Assert.Equal(0, Frame(playback))
-                 GetField(Of MyCustomControls.ToolStripTrackBar)(playback, "timelineToolStripTrackBar").Value = 25
+                 Dim timeline As MyCustomControls.ToolStripTrackBar = GetField(Of MyCustomControls.ToolStripTrackBar)(playback, "timelineToolStripTrackBar")
+                 timeline.Value = 25
                  Assert.Equal(25, Frame(playback))
                  TypeFrame(playback, "0:01.500")
                  Assert.Equal(30, Frame(playback))
+                 ' Left in the frame box is the box's own; outside the text boxes Left and Right step.
+                 PressKeys(playback, "Left")
+                 Assert.Equal(30, Frame(playback))
+                 timeline.Focus()
                  CallMethod(playback, "OnKeyDown", New KeyEventArgs(Keys.Right))
                  Assert.Equal(31, Frame(playback))
+                 timeline.Focus()
                  CallMethod(playback, "OnKeyDown", New KeyEventArgs(Keys.Left))
                  Assert.Equal(30, Frame(playback))
+                 ' That leaves the focus in the notes box, where Ctrl+X and Left are the box's own.
+                 PressKeys(playback, "ctrl+x Left")
+                 Assert.Equal(30, Frame(playback))
+                 Assert.Equal(128, SequenceOf(playback).EventValues(1, 30))
              End Sub)
     End Sub
 
