@@ -35,9 +35,8 @@ Public Class FixedupSortedList(Of TKey, TValue)
     Public Function KeyArray() As TKey()
 
         If Me.m_dirty Then
-            ' VB sizes by upper bound, so the array has Count + 1 slots and the last one holds
-            ' the default TKey.
-            ReDim Me.m_keys(Me.Count)
+            ' VB sizes by upper bound, so an upper bound of Count - 1 gives one slot per key.
+            ReDim Me.m_keys(Me.Count - 1)
             Dim key As TKey
             For Each key In Me.Keys
                 ' Keys are enumerated in sorted order, so each key lands at its sorted

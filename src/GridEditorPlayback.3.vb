@@ -38,8 +38,11 @@ Partial Public Class GridEditorPlayback
         gridBitmap = Convert.FromBase64String(setupNode.SelectSingleNode("BackgroundImage").InnerText)
 30:
         If gridBitmap.Length > 0 Then
+            ' A copy, since a bitmap read from a stream needs the stream for as long as it lives.
             Dim ms As New IO.MemoryStream(gridBitmap)
-            m_bkgImageBitmap = New Bitmap(ms)
+            Dim src As New Bitmap(ms)
+            m_bkgImageBitmap = New Bitmap(src)
+            src.Dispose()
             ms.Dispose()
         End If
 31:
@@ -188,7 +191,7 @@ Partial Public Class GridEditorPlayback
             MyExt.DebugMsg(Me.Text & " no playback settings found, found in profile? " & (Not Me.m_playbackSettings Is Nothing))
             ' ReadOnly is read only when falling back to the profile settings. Saved window
             ' settings leave it False.
-            m_readonly = Boolean.Parse(MyExt.SafeInner(m_playbackSettings.SelectSingleNode("ReadOnly"), "False", 0))
+            m_readonly = m_playbackSettings IsNot Nothing AndAlso Boolean.Parse(MyExt.SafeInner(m_playbackSettings.SelectSingleNode("ReadOnly"), "False", 0))
         End If
         Dim gridpos As String
         Dim gridsize As String

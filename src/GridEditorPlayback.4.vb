@@ -8,10 +8,10 @@ Partial Public Class GridEditorPlayback
 
 #Region "Mouse actions"
     Private Sub pictureBoxShowGrid_moremouse(ByVal sender As Object, ByVal e As System.EventArgs) Handles pictureBoxShowGrid.Click, pictureBoxShowGrid.MouseLeave
-        ' Click and MouseLeave are replayed as a left-button event at the current cursor position.
-        ' Points outside the box are rejected below.
+        ' Click is replayed with its own button, and MouseLeave as a left-button event, at the
+        ' current cursor position. Points outside the box are rejected below.
         Dim pt = pictureBoxShowGrid.PointToClient(Cursor.Position)
-        pictureBoxShowGrid_mouse(sender, New MouseEventArgs(MouseButtons.Left, 1, pt.X, pt.Y, 0))
+        pictureBoxShowGrid_mouse(sender, New MouseEventArgs(If(TypeOf e Is MouseEventArgs, CType(e, MouseEventArgs).Button, MouseButtons.Left), 1, pt.X, pt.Y, 0))
     End Sub
 
     Private Sub pictureBoxShowGrid_mouse(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pictureBoxShowGrid.MouseUp, pictureBoxShowGrid.MouseDown, pictureBoxShowGrid.MouseMove
@@ -163,6 +163,8 @@ Partial Public Class GridEditorPlayback
                 m_curframe = frm
             Case "nextFrame"
                 ' are we going to be extending the end of sequence? (note total event is 1... based whereas frames are 0..
+                ' No: the last frame stays the current one.
+                If m_curframe >= m_seq.TotalEventPeriods - 1 Then GoTo gotframe
                 m_curframe += 1
                 ' Any non-zero channel in the edited range means the frame already has data, so it
                 ' is shown as it is.
@@ -576,6 +578,7 @@ L0:     MsgBox("Closing: " & Err.Description & " at " & Erl())
             Next
         Next
         brush.Dispose()
+        bit.Dispose()
 
         Clipboard.SetDataObject(bm, True)
         bm.Dispose()

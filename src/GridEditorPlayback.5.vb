@@ -427,8 +427,8 @@ err:
 		If GradOnOffToolStripMenuItem.Checked And m_gradlen <> 0 _
 		   And m_curframe >= m_gradstartframe And m_curframe <= m_gradfinishframe Then
 
-			colorToolStripSplitButton.ToolTipText = "Gradient brush: " & ColorName(colorToolStripSplitButton.BackColor, True)
 			colorToolStripSplitButton.BackColor = MakeGradient(m_curframe)
+			colorToolStripSplitButton.ToolTipText = "Gradient brush: " & ColorName(colorToolStripSplitButton.BackColor, True)
 
 		ElseIf Not m_selectedPalette Is Nothing Then
 
@@ -517,13 +517,13 @@ err:
 			Dim intensity As Byte = m_seq.EventValues(chnum, m_curframe)
 			Return Color.FromArgb(255, intensity, intensity, intensity)
 		Else
-			' for regular systems, just look at channels n, n+1, n+2 for R, G, B respectively
+			' for regular systems, just look at channels n, n+1, n+2 for R, G, B respectively (blue at n+3 with five channels)
 			' if 4 or more channels, the extra channel's intensity raises R, G & B of the picker brush
 			Dim r As Byte = m_seq.EventValues(chnum, m_curframe)
 			Dim g As Byte = 0
 			Dim b As Byte = 0
 			If m_chwidth >= 2 Then g = m_seq.EventValues(chnum + 1, m_curframe)
-			If m_chwidth >= 3 Then b = m_seq.EventValues(chnum + 2, m_curframe)
+			If m_chwidth >= 3 Then b = m_seq.EventValues(chnum + CInt(MyExt.IIf(m_chwidth = 5, 3, 2)), m_curframe)
 			If m_chwidth >= 4 Then
 				' Reads white from the same offsets that SetPixelColor writes.
 				Dim i As Byte = m_seq.EventValues(chnum + CInt(MyExt.IIf(m_chwidth = 5, 2, 3)), m_curframe)

@@ -73,7 +73,8 @@ Partial Public Class GridEditorPlayback
     Private m_initx As Integer
     Private m_inity As Integer
     Private m_readonly As Boolean
-    Private m_bkgImageBuffer(,) As UInteger
+    ' Empty until a Display node gives the grid's size.
+    Private m_bkgImageBuffer(-1, -1) As UInteger
     Private m_cellSize As Integer
     Private m_channelBrush As New SolidBrush(Color.Black)
     Private m_channelColors() As Drawing.Color

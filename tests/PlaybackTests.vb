@@ -105,6 +105,18 @@ Public Class PlaybackTests
     End Sub
 
     <Fact>
+    Public Sub OpensOnASetupWithNoDisplay()
+        OnUi(Sub()
+                 Dim playback As GridEditorPlayback = OpenPlayback(Sub(doc)
+                                                               Dim grid As XmlNode = doc.SelectSingleNode("//PlugIn[@name='Grid Editor']")
+                                                               grid.RemoveChild(grid.SelectSingleNode("Display"))
+                                                           End Sub)
+                 Pump()
+                 Assert.Equal(59, GetField(Of MyCustomControls.ToolStripTrackBar)(playback, "timelineToolStripTrackBar").Maximum)
+             End Sub)
+    End Sub
+
+    <Fact>
     Public Sub ShowsTheRunningSequenceLiveUntilItsEnd()
         OnUi(Sub()
                  Dim playback As GridEditorPlayback = OpenPlayback()
@@ -204,6 +216,9 @@ Public Class PlaybackTests
                  Click(playback, "prevFrameToolStripButton")
                  Assert.Equal(9, Frame(playback))
                  Click(playback, "lastFrameToolStripButton")
+                 Assert.Equal(59, Frame(playback))
+                 ' Next on the last frame stays there.
+                 Click(playback, "nextFrameToolStripButton")
                  Assert.Equal(59, Frame(playback))
                  Click(playback, "recentFrameToolStripButton")
                  Assert.Equal(9, Frame(playback))
@@ -335,6 +350,12 @@ Public Class PlaybackTests
                  Assert.Equal({255, 0, 255}, PixelValues(playback, 0, 0, 44))
                  Assert.Equal({0, 0, 255}, PixelValues(playback, 0, 0, 46))
                  Assert.Equal({0, 0, 0}, PixelValues(playback, 0, 0, 47))
+                 ' A real right click clears the cell and paints no gradient.
+                 Dim cell As Point = GetField(Of PictureBox)(playback, "pictureBoxShowGrid").PointToScreen(New Point(13, 4))
+                 Process.Start("xdotool", String.Format("mousemove --sync {0} {1} click 3", cell.X, cell.Y)).WaitForExit()
+                 Pump()
+                 Process.Start("xdotool", "mousemove 0 0").WaitForExit()
+                 Assert.Equal({0, 0, 0}, PixelValues(playback, 1, 0, 42))
              End Sub)
     End Sub
 
@@ -430,6 +451,15 @@ Public Class PlaybackTests
     End Sub
 
     <Fact>
+    Public Sub NoteKeysAreJustTheSortedKeys()
+        Dim notes As New FixedupSortedList(Of Integer, String)
+        notes.Add(30, "c")
+        notes.Add(10, "a")
+        notes.Add(20, "b")
+        Assert.Equal({10, 20, 30}, notes.KeyArray)
+    End Sub
+
+    <Fact>
     Public Sub DirtyJoinsTheChangeDescriptions()
         OnUi(Sub()
                  Dim playback As GridEditorPlayback = OpenPlayback()
@@ -449,7 +479,7 @@ Public Class PlaybackTests
     <InlineData("RGB", 200, 10, 50, "200,10,50,0,0", "200,10,50")>
     <InlineData("RGBW", 200, 10, 50, "200,10,50,0,0", "200,10,50")>
     <InlineData("RGBW", 90, 90, 90, "0,0,0,90,0", "90,90,90")>
-    <InlineData("RGWB", 200, 10, 50, "200,10,0,50,0", "200,10,0")>
+    <InlineData("RGWB", 200, 10, 50, "200,10,0,50,0", "200,10,50")>
     <InlineData("RGWB", 90, 90, 90, "0,0,90,0,0", "90,90,90")>
     Public Sub SetsAndReadsAPixelPerWidth(type As String, red As Integer, green As Integer, blue As Integer, stored As String, read As String)
         OnUi(Sub()
