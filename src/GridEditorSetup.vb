@@ -763,8 +763,11 @@ L0:     '###10### Throws an error up the call stack
         End Select
 
         '## create bitmap from the loaded data
+        ' A copy, since a bitmap read from a stream needs the stream for as long as it lives.
         Dim ms As New System.IO.MemoryStream(data)
-        Dim bmp As New Bitmap(ms)
+        Dim src As New Bitmap(ms)
+        Dim bmp As New Bitmap(src)
+        src.Dispose()
         ms.Close()
         ms.Dispose()
 
@@ -804,6 +807,7 @@ L0:     '###10### Throws an error up the call stack
                 Dim obmp As New Bitmap(m_bkgImageBitmap)
                 obmp.Save(System.IO.Path.ChangeExtension(Me.saveFileDialog.FileName, ".jpg"), _
                           ImageFormat.Jpeg)
+                obmp.Dispose()
                 MessageBox.Show("File saved.", Me.Text, _
                                 MessageBoxButtons.OK, _
                                 MessageBoxIcon.Information)
@@ -991,6 +995,7 @@ L0:     '###10### Throws an error up the call stack
             Next
         Next
         brush.Dispose()
+        g.Dispose()
 
         '## dump to Windows clipboard
         Clipboard.SetDataObject(bmp, True)
@@ -1247,7 +1252,10 @@ L0:     '###10### Throws an error up the call stack
         gfx.Dispose()
         attributes.Dispose()
 
+        ' The copy it replaces is disposed.
+        Dim shown As Image = Me.pictureBoxSetupGrid.BackgroundImage
         Me.pictureBoxSetupGrid.BackgroundImage = brtbit
+        If shown IsNot Nothing Then shown.Dispose()
     End Sub
 
     Private Sub SetStatusText(cursorat As String, gridsize As String)
@@ -1815,7 +1823,8 @@ L0:     '###10### Throws an error up the call stack
             If toPreview Then
                 '## blow away current bitmaps in our channel range
                 'NOTE CAREFULLY: this DOES delete channels
-                For Each n As Xml.XmlNode In destnode.SelectNodes("Channels/Channel")
+                ' A copy of the list, which the removals would otherwise cut short.
+                For Each n As Xml.XmlNode In destnode.SelectNodes("Channels/Channel").Cast(Of Xml.XmlNode).ToList
                     Dim i As Integer = Convert.ToInt32(n.Attributes("number").Value)
                     If (i < m_startChannel) Or (i > m_endChannel) Then Continue For
                     DebugMsg("remove my old channel " & i)
@@ -1892,7 +1901,8 @@ L0:     '###10### Throws an error up the call stack
             End If
 
             For Each ch As Integer In m_previewBitmaps.Keys
-                ' Only grid pixels present in the map are renamed and recoloured.
+                ' Only grid pixels present in the map and the list are renamed and recoloured.
+                If ch >= Me.channelsToolStripComboBox.Items.Count Then Continue For
                 Dim pixelname As String = LeftOf(StrBtwn(Me.channelsToolStripComboBox.Items(ch).ToString, "[", "]"), " R, G")
                 For i As Integer = 1 To Math.Min(chwidth, 4)
                     '## assume RGBW order, set origin channel

@@ -29,7 +29,7 @@ Public Class GridHelpers
             If bestPossible Is Nothing Then
                 bestPossible = ym
             End If
-            If Not ys Or ym.SelectSingleNode("BackgroundImage").InnerText.Length > 0 Then
+            If Not ys OrElse ym.SelectSingleNode("BackgroundImage").InnerText.Length > 0 Then
                 Return ym
             End If
         Next

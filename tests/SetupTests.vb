@@ -206,7 +206,9 @@ Public Class SetupTests
     Public Sub ListsOnlyWholePixelsOfTheRange()
         RunSetupOnUi(Sub(dialog)
                          Assert.Equal({"Matrix [1,0 R, G, B] #4-6", "Matrix [2,0 R, G, B] #7-9", "Matrix [3,0 R, G, B] #10-12"}, Combo(dialog).Items.Cast(Of String))
-                         GetField(Of Button)(dialog, "buttonCancel").PerformClick()
+                         ' The cells of the partial pixel (channels 13 and 14) do not stop OK from saving.
+                         Dialogs.Expect(Reply(DialogResult.OK, "channel names/colors updated."))
+                         GetField(Of Button)(dialog, "buttonOK").PerformClick()
                      End Sub,
                      Sub(doc)
                          doc.SelectSingleNode("//PlugIn[@name='Grid Editor']").Attributes("from").Value = "4"
@@ -227,6 +229,18 @@ Public Class SetupTests
                          Assert.Null(Picture(dialog).BackgroundImage)
                          Assert.False(GetField(Of TrackBar)(dialog, "brightnessTrackBar").Visible)
                          CancelWithoutSaving(dialog)
+                     End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub FindsAPreviewThatHasNoImage()
+        RunSetupOnUi(Sub(dialog)
+                         Assert.True(GetField(Of ToolStripItem)(dialog, "savetoPreviewToolStripMenuItem").Enabled)
+                         GetField(Of Button)(dialog, "buttonCancel").PerformClick()
+                     End Sub,
+                     Sub(doc)
+                         Dim preview As XmlNode = doc.SelectSingleNode("//PlugIn[@name='Adjustable preview']")
+                         preview.RemoveChild(preview.SelectSingleNode("BackgroundImage"))
                      End Sub)
     End Sub
 
