@@ -127,7 +127,7 @@ Module MyExt
         Return rval
     End Function
     <System.Runtime.CompilerServices.Extension()> Function toHex(ByVal str As String) As String
-        Return String.Format("{0:x2}", str)
+        Return String.Concat(str.Select(Function(c) AscW(c).ToString("x2")))
     End Function
 
     ''' <summary>

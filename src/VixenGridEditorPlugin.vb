@@ -240,7 +240,7 @@ ErrorHandler:
         Dim elapsed As TimeSpan = now.Subtract(m_starttime)
         ' Shows the time elapsed since Startup. For example, 1 h 2 min 3.045 s prints as
         ' [T+1:02:03.045].
-        Dim outbuf As String = String.Format("[T+{0:D}:{1:D2}:{2:D2}.{3:D3}] " & buf & vbCrLf, elapsed.Hours, elapsed.Minutes, elapsed.Seconds, elapsed.Milliseconds)
+        Dim outbuf As String = String.Format("[T+{0:D}:{1:D2}:{2:D2}.{3:D3}] {4}{5}", elapsed.Hours, elapsed.Minutes, elapsed.Seconds, elapsed.Milliseconds, buf, vbCrLf)
         ' Serializes appends so that concurrent messages do not collide on the file.
         SyncLock LogFileContention
             IO.File.AppendAllText(m_logfile, outbuf)
