@@ -48,6 +48,16 @@ Public Class PlaybackTests
         Pump()
     End Sub
 
+    ''' <summary>
+    ''' Clicks the mouse button (xdotool's number) on the point of the control, as a user does.
+    ''' </summary>
+    Private Shared Sub RealClick(control As Control, at As Point, button As Integer)
+        Dim screen As Point = control.PointToScreen(at)
+        Process.Start("xdotool", String.Format("mousemove --sync {0} {1} click {2}", screen.X, screen.Y, button)).WaitForExit()
+        Pump()
+        Process.Start("xdotool", "mousemove 0 0").WaitForExit()
+    End Sub
+
     Private Shared Function Frame(playback As GridEditorPlayback) As Integer
         Return GetField(Of Integer)(playback, "m_curframe")
     End Function
@@ -314,6 +324,22 @@ Public Class PlaybackTests
     End Sub
 
     <Fact>
+    Public Sub RightClickClearsACellInTheWindowThatPlayOpened()
+        OnUi(Sub()
+                 Dim host As HostWindow = OpenSample()
+                 For Each key As String In {"F5", "F7"}
+                     Dim item As ToolStripItem = Harness.HostItem(host, key)
+                     RealClick(item.Owner, item.Bounds.Location + New Size(5, 5), 1)
+                 Next
+                 Dim playback As GridEditorPlayback = host.MdiChildren.OfType(Of GridEditorPlayback).Single
+                 Dim at As Integer = Frame(playback)
+                 SequenceOf(playback).EventValues(3, at) = 200
+                 RealClick(GetField(Of PictureBox)(playback, "pictureBoxShowGrid"), New Point(13, 4), 3)
+                 Assert.Equal({0, 0, 0}, PixelValues(playback, 1, 0, at))
+             End Sub)
+    End Sub
+
+    <Fact>
     Public Sub PicksPaletteAndChosenColours()
         OnUi(Sub()
                  Dim playback As GridEditorPlayback = OpenAt(45)
@@ -351,10 +377,7 @@ Public Class PlaybackTests
                  Assert.Equal({0, 0, 255}, PixelValues(playback, 0, 0, 46))
                  Assert.Equal({0, 0, 0}, PixelValues(playback, 0, 0, 47))
                  ' A real right click clears the cell and paints no gradient.
-                 Dim cell As Point = GetField(Of PictureBox)(playback, "pictureBoxShowGrid").PointToScreen(New Point(13, 4))
-                 Process.Start("xdotool", String.Format("mousemove --sync {0} {1} click 3", cell.X, cell.Y)).WaitForExit()
-                 Pump()
-                 Process.Start("xdotool", "mousemove 0 0").WaitForExit()
+                 RealClick(GetField(Of PictureBox)(playback, "pictureBoxShowGrid"), New Point(13, 4), 3)
                  Assert.Equal({0, 0, 0}, PixelValues(playback, 1, 0, 42))
              End Sub)
     End Sub

@@ -47,7 +47,7 @@ Namespace MyCustomControls
         Private Sub start_edit(sender As Object, e As EventArgs) Handles Me.Enter, Me.GotFocus
             If m_busy Then Exit Sub
             m_busy = True
-            If FindForm.ActiveControl.Name <> Name Then Focus() ' just in case this wasn't initiated by the tab key, or keyboard (only) 
+            If FindForm.ActiveControl Is Nothing OrElse FindForm.ActiveControl.Name <> Name Then Focus() ' just in case this wasn't initiated by the tab key, or keyboard (only) 
             m_savedtext = Me.Text
             If CanSelect Then
                 HideSelection = False
@@ -134,7 +134,7 @@ Namespace MyCustomControls
         Private Sub start_edit(sender As Object, e As EventArgs) Handles MyBase.Enter, MyBase.GotFocus
             If m_busy Then Exit Sub
             m_busy = True
-            If Control.FindForm.ActiveControl.Name <> Name Then Control.FindForm.ActiveControl = Control ' just in case this wasn't initiated by the tab key, or keyboard (only) 
+            If Control.FindForm.ActiveControl Is Nothing OrElse Control.FindForm.ActiveControl.Name <> Name Then Control.FindForm.ActiveControl = Control ' just in case this wasn't initiated by the tab key, or keyboard (only) 
             m_savedtext = MyBase.Text
             If MyBase.CanSelect Then
                 HideSelection = False
