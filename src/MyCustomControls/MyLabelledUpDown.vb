@@ -21,7 +21,8 @@ Namespace MyCustomControls
                 Return Me.label1.Text
             End Get
             Set(ByVal value As String)
-                If value = Me.label1.Text Then Exit Property
+                ' Compared as written, so a change of letter case is kept.
+                If String.Equals(value, Me.label1.Text) Then Exit Property
                 Me.label1.Text = value
             End Set
         End Property
@@ -36,7 +37,7 @@ Namespace MyCustomControls
                 Return Me.label1.Width
             End Get
             Set(ByVal value As Integer)
-                If value = Me.label1.Width Then Exit Property
+                If value = Me.LabelWidth Then Exit Property
                 If value = 0 Then
                     Me.label1.AutoSize = True
                 Else
@@ -123,6 +124,8 @@ Namespace MyCustomControls
             End If
             Me.numericUpDown1.Height = Me.ClientRectangle.Height
             Me.label1.Height = Me.ClientRectangle.Height
+            ' Raises Resize for the control's subscribers.
+            MyBase.OnResize(e)
 
             Me.doing_resize = False
         End Sub

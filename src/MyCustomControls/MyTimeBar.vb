@@ -73,7 +73,7 @@ Public Class MyTimeBar
     Set(ByVal value As Integer)
       If value = m_TickFrequency Then Return
       m_TickFrequency = value
-      Invalidate()
+      PlaceSliders()
     End Set
   End Property
 
@@ -86,7 +86,7 @@ Public Class MyTimeBar
     Set(ByVal value As Orientation)
       If value = m_orient Then Return
       m_orient = value
-      Invalidate()
+      PlaceSliders()
     End Set
   End Property
 
@@ -158,11 +158,11 @@ Public Class MyTimeBar
       If value > m_Maximum Then value = m_Maximum
       If value = m_Minimum Then Return
       m_Minimum = value
-      ' Values are raised directly, bypassing the Value1/Value2 setters. No ValueChanged event
-      ' fires and the cached slider rectangles are not recomputed.
-      If m_Value(0) < value Then m_Value(0) = value
-      If m_Value(1) < value Then m_Value(1) = value
-      Invalidate()
+      ' Values are raised through the Value1/Value2 setters, which raise their events, and every
+      ' slider is placed again on the new range.
+      If m_Value(0) < value Then Value1 = value
+      If m_Value(1) < value Then Value2 = value
+      PlaceSliders()
     End Set
   End Property
 
@@ -177,10 +177,10 @@ Public Class MyTimeBar
       If value < m_Minimum Then value = m_Minimum
       If value = m_Maximum Then Return
       m_Maximum = value
-      ' As in Minimum, values lowered here raise no event and keep their old rectangles.
-      If m_Value(0) > value Then m_Value(0) = value
-      If m_Value(1) > value Then m_Value(1) = value
-      Invalidate()
+      ' As in Minimum, values are lowered through their setters and the sliders placed again.
+      If m_Value(0) > value Then Value1 = value
+      If m_Value(1) > value Then Value2 = value
+      PlaceSliders()
     End Set
   End Property
 
@@ -191,8 +191,8 @@ Public Class MyTimeBar
   Private m_Value() As Integer = {3, 7}                                        ' current values of slider
   ''' <summary>
   ''' Field initializers run in declaration order, so this must stay below m_Minimum, m_Maximum and
-  ''' m_TickFrequency, which ValToRect reads. The rectangles are recomputed only in the
-  ''' Value1/Value2 setters, from the size the control has at that moment.
+  ''' m_TickFrequency, which ValToRect reads. The rectangles are recomputed in the Value1/Value2
+  ''' setters and by PlaceSliders, from the size the control has at that moment.
   ''' </summary>
   Private m_SliderRect() As Rectangle = {ValToRect(3), ValToRect(7)}           ' current Rectangle of sliders
 
@@ -248,6 +248,16 @@ Public Class MyTimeBar
     SetStyle(ControlStyles.AllPaintingInWmPaint, True)
     SetStyle(ControlStyles.UserPaint, True)
     SetStyle(ControlStyles.DoubleBuffer, True)
+  End Sub
+
+  ''' <summary>
+  ''' Computes both slider rectangles again and repaints, after the size, orientation, tick
+  ''' frequency or range changed.
+  ''' </summary>
+  Private Sub PlaceSliders() Handles Me.Resize
+    m_SliderRect(0) = ValToRect(m_Value(0))
+    m_SliderRect(1) = ValToRect(m_Value(1))
+    Invalidate()
   End Sub
 
 
@@ -439,23 +449,25 @@ Public Class MyTimeBar
   ' DOES create a Value from a Point
   Private Function PointToValue(ByVal xy As Point) As Integer
     ' Maps a mouse point to a value. p is the slider's leading edge measured from the track start
-    ' and l is the track length; a zero range counts as 1. Example: inner width 220, range 0..10
-    ' and a leading edge at 110 px give Round(110 * 10 / 220) + 0 = 5.
+    ' and l is the track length less one pointer; a zero range or track counts as 1. Example: inner
+    ' width 220 with a 22 px pointer, range 0..10 and a leading edge at 99 px give
+    ' Round(99 * 10 / 198) + 0 = 5.
     Dim p As Integer                                            ' p value
     Dim l As Integer                                            ' lenght
     ' checks based on orientation
     If (Orientation = Orientation.Horizontal) Then
       p = xy.X - m_mouseOfs - Padding.Left
-            l = Width - Padding.Left - Padding.Right
+            ' The track less one pointer, as ValToRect places the sliders.
+            l = Width - Padding.Left - Padding.Right - m_SliderRect(0).Width
 
     Else
             ' Measured up from the inner bottom, less the grab offset, so the slider's bottom edge
             ' follows the mouse.
             p = CInt(Height - Padding.Bottom - xy.Y - m_mouseOfs)
-            l = Height - Padding.Top - Padding.Bottom
+            l = Height - Padding.Top - Padding.Bottom - m_SliderRect(0).Height
     End If
 
-    Return CInt(Math.Round((p * Math.Max(Maximum - Minimum, 1)) / CDbl(l) + Minimum))
+    Return CInt(Math.Round((p * Math.Max(Maximum - Minimum, 1)) / CDbl(Math.Max(l, 1)) + Minimum))
   End Function
 
   ' DOES create a Rectangle for a Value
@@ -468,10 +480,10 @@ Public Class MyTimeBar
         Dim len2 As Integer
         Dim p As Integer, d As Integer
     If (Orientation = Orientation.Horizontal) Then
-      ' Slider thickness in tenths of a pixel: the track is split into tickCount - 2 slots and the
-      ' pointer is two slots wide. Example: inner width 220 with 22 slots gives 110, a 22 px
-      ' pointer, never under 10 px.
-      len2 = CInt(Math.Round((10 * e1) / CDbl(tickCount - 2)))
+      ' Slider thickness in tenths of a pixel: the track is split into tickCount - 2 slots, at least
+      ' two, and the pointer is two slots wide. Example: inner width 220 with 22 slots gives 110, a
+      ' 22 px pointer, never under 10 px.
+      len2 = CInt(Math.Round((10 * e1) / CDbl(Math.Max(tickCount - 2, 2))))
       p = Padding.Left
             ' The value, clamped to Minimum..Maximum, is spread over the track less one pointer
             ' width, so at Maximum the pointer ends at the right inner edge. Example: (220 - 22) *
@@ -484,7 +496,7 @@ Public Class MyTimeBar
                            CInt(Math.Round(Math.Max((2 * len2) / 10.0R, 10.0R))), _
                            CInt(Math.Round(Math.Max((4 * e2) / 5.0R, 10.0R))))
     Else
-            len2 = CInt(Math.Round((10 * e2) / CDbl(tickCount - 2)))
+            len2 = CInt(Math.Round((10 * e2) / CDbl(Math.Max(tickCount - 2, 2))))
             ' d is the pointer's bottom edge, moved up from the inner bottom as the value grows.
             ' The top sits one pointer thickness above it.
             d = Height - Padding.Bottom

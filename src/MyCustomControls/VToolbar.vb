@@ -87,14 +87,16 @@ Namespace MyCustomControls
             ' The fraction's digit count follows Multiplier: one digit for multiples of 100, two
             ' for multiples of 10, three otherwise.
             If Multiplier Mod 100 = 0 Then
-                sb.Append(String.Format(".{0}", _ms / 100.0))
+                sb.Append(String.Format(".{0}", _ms \ 100))
             ElseIf Multiplier Mod 10 = 0 Then
-                sb.Append(String.Format(".{0:00}", _ms / 10.0))
+                sb.Append(String.Format(".{0:00}", _ms \ 10))
             Else
                 sb.Append(String.Format(".{0:000}", _ms))
             End If
             ' The raw Value is appended in brackets after the formatted time.
             Me.m_textbox.Text = sb.ToString & " (" & Value & ")"
+            ' The rewritten text is no user edit, so validating does not parse it back to a number.
+            Me.UserEdit = False
         End Sub
 
     End Class
@@ -232,7 +234,7 @@ Namespace MyCustomControls
                 Return MyLabelledUpDown().LabelText
             End Get
             Set(ByVal value As String)
-                If value = MyLabelledUpDown().LabelText Then Exit Property
+                If String.Equals(value, MyLabelledUpDown().LabelText) Then Exit Property
                 MyLabelledUpDown().LabelText = value
             End Set
         End Property
