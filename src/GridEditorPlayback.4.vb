@@ -564,7 +564,7 @@ L0:     MsgBox("Closing: " & Err.Description & " at " & Erl())
             For Each ch In m_outline(k)
                 Dim realchan = ch + m_startChannel
                 brush.Color = GetPixelColor(realchan)
-                If brush.Color = Color.Black Then
+                If brush.Color.ToArgb = Color.Black.ToArgb Then
                     Continue For
                 End If
 
