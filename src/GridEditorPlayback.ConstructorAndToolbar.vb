@@ -15,8 +15,8 @@ Partial Public Class GridEditorPlayback
         InitializeComponent()
         ' Add any initialization after the InitializeComponent() call.
         Dim gridBitmap() As Byte
-        Dim pb As Xml.XmlNode
-        Dim wtf As String = String.Empty
+        Dim displayNode As Xml.XmlNode
+        Dim errorDetail As String = String.Empty
         ' Any runtime error in the constructor skips the remaining setup and only shows a message.
         ' Erl reports the nearest numeric label above the failing line, so the labels identify the
         ' stage that failed.
@@ -46,10 +46,10 @@ Partial Public Class GridEditorPlayback
             ms.Dispose()
         End If
 31:
-        pb = setupNode.SelectSingleNode("Display")
+        displayNode = setupNode.SelectSingleNode("Display")
         ' A missing or unknown pixel type falls back to one channel per pixel.
-        Dim pt As String = MyExt.SafeInner(setupNode.SelectSingleNode("PixelType"), String.Empty, 0)
-        Select Case pt
+        Dim pixelType As String = MyExt.SafeInner(setupNode.SelectSingleNode("PixelType"), String.Empty, 0)
+        Select Case pixelType
             Case "Mono"
                 m_chwidth = 1
             Case "R/G"
@@ -67,16 +67,16 @@ Partial Public Class GridEditorPlayback
 32:
         ' Used when the profile has no Display node.
         m_cellSize = 8
-        If pb IsNot Nothing Then
-            m_cellSize = Convert.ToInt32(pb.SelectSingleNode("PixelSize").InnerText)
+        If displayNode IsNot Nothing Then
+            m_cellSize = Convert.ToInt32(displayNode.SelectSingleNode("PixelSize").InnerText)
         End If
 33:
         If m_bkgImageBitmap Is Nothing Then
 34:
-            If pb IsNot Nothing Then
+            If displayNode IsNot Nothing Then
                 ' Each cell takes its size plus a 1-pixel gap, so 32 cells at size 8 give 32 * 9 =
                 ' 288 pixels.
-                SetPictureBoxSize(Convert.ToInt32(pb.SelectSingleNode("Width").InnerText) * (m_cellSize + 1), Convert.ToInt32(pb.SelectSingleNode("Height").InnerText) * (m_cellSize + 1))
+                SetPictureBoxSize(Convert.ToInt32(displayNode.SelectSingleNode("Width").InnerText) * (m_cellSize + 1), Convert.ToInt32(displayNode.SelectSingleNode("Height").InnerText) * (m_cellSize + 1))
             End If
         Else
 35:
@@ -85,16 +85,16 @@ Partial Public Class GridEditorPlayback
             SetPictureBoxSize(m_bkgImageBitmap.Width, m_bkgImageBitmap.Height)
         End If
 36:
-        If pb IsNot Nothing Then 'boy this sucks
+        If displayNode IsNot Nothing Then 'boy this sucks
             ' The stored brightness is shifted and scaled: 10 gives 0, 20 gives 1.0 and 0 gives
             ' -1.0.
-            SetBrightness((Integer.Parse(pb.SelectSingleNode("Brightness").InnerText) - 10) / 10.0F)
+            SetBrightness((Integer.Parse(displayNode.SelectSingleNode("Brightness").InnerText) - 10) / 10.0F)
         End If
 37:
-        If pb IsNot Nothing Then
+        If displayNode IsNot Nothing Then
             ' VB array bounds are upper bounds, hence the -1. The buffer is indexed [row, column],
             ' so its size is Height by Width.
-            m_bkgImageBuffer = New UInt32(Convert.ToInt32(pb.SelectSingleNode("Height").InnerText) - 1, Convert.ToInt32(pb.SelectSingleNode("Width").InnerText) - 1) {}
+            m_bkgImageBuffer = New UInt32(Convert.ToInt32(displayNode.SelectSingleNode("Height").InnerText) - 1, Convert.ToInt32(displayNode.SelectSingleNode("Width").InnerText) - 1) {}
         End If
         Dim reorder As Boolean = Boolean.Parse(Vixen.Xml.GetNodeAlways(setupNode, "RedirectOutputs", "False").InnerText)
 
@@ -146,21 +146,21 @@ Partial Public Class GridEditorPlayback
                 ' Each 4-byte group is one packed cell, with the high and low 16 bits as a
                 ' coordinate pair. If the text decodes to a length that is not a multiple of 4,
                 ' the last read throws and jumps to the error handler.
-                For tmp As Integer = 0 To gridBitmap.Length - 1 Step 4
-                    Dim bkk As UInt32 = BitConverter.ToUInt32(gridBitmap, tmp)
+                For offset As Integer = 0 To gridBitmap.Length - 1 Step 4
+                    Dim cell As UInt32 = BitConverter.ToUInt32(gridBitmap, offset)
                     If cnum < m_startChannel + 10 Then
-                        MyExt.DebugMsg("add bitmap (" & CInt(bkk >> 16) & "," & CInt(bkk And 65535) & ")")
+                        MyExt.DebugMsg("add bitmap (" & CInt(cell >> 16) & "," & CInt(cell And UInt16.MaxValue) & ")")
                     End If
-                    If Not ch.Contains(bkk) Then
-                        ch.Add(bkk)
+                    If Not ch.Contains(cell) Then
+                        ch.Add(cell)
                     End If
                     ' m_outline is the reverse map, from a cell to every channel index that lights
                     ' it. Like the per-channel list, it holds no duplicates.
-                    If Not m_outline.ContainsKey(bkk) Then
-                        m_outline.Add(bkk, New List(Of Integer))
+                    If Not m_outline.ContainsKey(cell) Then
+                        m_outline.Add(cell, New List(Of Integer))
                     End If
-                    If Not m_outline.Item(bkk).Contains(chinx) Then
-                        m_outline.Item(bkk).Add(chinx)
+                    If Not m_outline.Item(cell).Contains(chinx) Then
+                        m_outline.Item(cell).Add(chinx)
                     End If
                 Next
                 m_previewBitmaps(chinx) = ch
@@ -176,9 +176,9 @@ Partial Public Class GridEditorPlayback
         Me.m_notes = New FixedupSortedList(Of Integer, String)
         If Me.m_notesNode IsNot Nothing Then
 5:
-            For Each ebik As Xml.XmlNode In Me.m_notesNode.SelectNodes(String.Format("Note[@grid='{0}']", setupNode.Attributes("id").Value))
-                Dim evtime As Integer = Me.Time2Frame(ebik.Attributes("time").Value)
-                Me.m_notes.Add(evtime, ebik.InnerText)
+            For Each noteNode As Xml.XmlNode In Me.m_notesNode.SelectNodes(String.Format("Note[@grid='{0}']", setupNode.Attributes("id").Value))
+                Dim evtime As Integer = Me.Time2Frame(noteNode.Attributes("time").Value)
+                Me.m_notes.Add(evtime, noteNode.InnerText)
             Next
         End If
 6:
@@ -187,7 +187,7 @@ Partial Public Class GridEditorPlayback
         m_readonly = False
 
         If Me.m_playbackSettings Is Nothing Then
-            Me.m_playbackSettings = pb ' use loaded prof config as default
+            Me.m_playbackSettings = displayNode ' use loaded prof config as default
             MyExt.DebugMsg(Me.Text & " no playback settings found, found in profile? " & (Not Me.m_playbackSettings Is Nothing))
             ' ReadOnly is read only when falling back to the profile settings. Saved window
             ' settings leave it False.
@@ -219,7 +219,7 @@ Partial Public Class GridEditorPlayback
 86:
                 m_initx = Convert.ToInt32(lpad0(MyExt.LeftOf(gridpos, ",")))
                 ' Records the Y text so an error message shows what failed to parse.
-                wtf = "pad " & MyExt.RightOf(gridpos, ",", False)
+                errorDetail = "pad " & MyExt.RightOf(gridpos, ",", False)
 87:
                 m_inity = Convert.ToInt32(lpad0(MyExt.RightOf(gridpos, ",", False)))
             End If
@@ -277,17 +277,17 @@ Partial Public Class GridEditorPlayback
         ' Return keeps the normal path out of the error handler.
         Return
 whoops:
-        MsgBox("New: " & Err.Description & " at " & Erl() & " " & wtf)
+        MsgBox("New: " & Err.Description & " at " & Erl() & " " & errorDetail)
 
     End Sub
     Protected Overrides ReadOnly Property CreateParams() As CreateParams
         Get
             Const CS_NOCLOSE As Integer = &H200
             ' Disables Close on the window menu
-            Dim rezult As CreateParams = MyBase.CreateParams
+            Dim params As CreateParams = MyBase.CreateParams
             ' The OR keeps the base class styles and adds only no-close.
-            rezult.ClassStyle = rezult.ClassStyle Or CS_NOCLOSE
-            Return rezult
+            params.ClassStyle = params.ClassStyle Or CS_NOCLOSE
+            Return params
         End Get
     End Property
     Dim m_stopwatch As New Stopwatch
@@ -422,25 +422,25 @@ whoops:
         ' The custom colour replaces the selected palette entry when there is one, otherwise only
         ' the current brush.
         If MyExt.LeftOf(sendername, "Tool") = "customColor" Then
-            Dim cc3 As New VixenGridEditor.ColorChooser.ColorChooser3
+            Dim chooser As New VixenGridEditor.ColorChooser.ColorChooser3
             If Me.m_selectedPalette Is Nothing Then
-                cc3.Text = "Select Ad-hoc Color"
-                cc3.Color = Me.colorToolStripSplitButton.BackColor
+                chooser.Text = "Select Ad-hoc Color"
+                chooser.Color = Me.colorToolStripSplitButton.BackColor
             Else
-                cc3.Text = String.Format("Select Palette[{0}] Color", MyExt.StrBtwn(Me.m_selectedPalette.Name, "color", "Tool"))
-                cc3.Color = Me.m_selectedPalette.BackColor
+                chooser.Text = String.Format("Select Palette[{0}] Color", MyExt.StrBtwn(Me.m_selectedPalette.Name, "color", "Tool"))
+                chooser.Color = Me.m_selectedPalette.BackColor
             End If
-            If cc3.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
-                Me.colorToolStripSplitButton.BackColor = cc3.Color
-                Me.colorToolStripSplitButton.ToolTipText = "Current brush: " & ColorName(cc3.Color, True)
+            If chooser.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
+                Me.colorToolStripSplitButton.BackColor = chooser.Color
+                Me.colorToolStripSplitButton.ToolTipText = "Current brush: " & ColorName(chooser.Color, True)
                 If Me.m_selectedPalette IsNot Nothing Then
-                    Me.m_selectedPalette.BackColor = cc3.Color
-                    Me.m_selectedPalette.ForeColor = ContrastingFillColor(cc3.Color)
-                    Me.m_selectedPalette.ToolTipText = ColorName(cc3.Color, True)
-                    Me.m_selectedPalette.Text = ColorName(cc3.Color, False)
+                    Me.m_selectedPalette.BackColor = chooser.Color
+                    Me.m_selectedPalette.ForeColor = ContrastingFillColor(chooser.Color)
+                    Me.m_selectedPalette.ToolTipText = ColorName(chooser.Color, True)
+                    Me.m_selectedPalette.Text = ColorName(chooser.Color, False)
                 End If
             End If
-            cc3.Dispose()
+            chooser.Dispose()
         Else
             If Me.m_selectedPalette IsNot Nothing Then
                 ' Only a different item is unchecked here. Clicking the same item is handled by

@@ -5,7 +5,7 @@ Partial Public Class GridEditorPlayback
     Private WithEvents GradStartToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Private WithEvents gradientToolStripSplitButton As System.Windows.Forms.ToolStripSplitButton
     Private WithEvents gradientFXToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Private WithEvents zoomFXTStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Private WithEvents zoomFXToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Private WithEvents scrollFXToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Private WithEvents selectionPaintToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Private WithEvents color00ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem

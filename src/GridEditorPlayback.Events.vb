@@ -16,7 +16,7 @@ Partial Public Class GridEditorPlayback
 
     Private Sub pictureBoxShowGrid_mouse(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pictureBoxShowGrid.MouseUp, pictureBoxShowGrid.MouseDown, pictureBoxShowGrid.MouseMove
         Dim updated As Boolean
-        Dim stb As StringBuilder
+        Dim channelNames As StringBuilder
         Dim x As Integer
         Dim y As Integer
         Dim key As UInt32
@@ -46,12 +46,12 @@ Partial Public Class GridEditorPlayback
         If Not m_outline.ContainsKey(key) Then Return
 
         updated = False
-        stb = New StringBuilder
+        channelNames = New StringBuilder
         For Each ch In m_outline(key)
 
             x = ch + m_startChannel
             DebugMsg("mouse is over channel " & x & "..+" & (m_chwidth - 1) & ", sel color " & (ColorName(colorToolStripSplitButton.BackColor, True)))
-            stb.AppendFormat(", {0}", LeftOf(StrBtwn(m_seq(x).Name, "[", "]"), " R"))
+            channelNames.AppendFormat(", {0}", LeftOf(StrBtwn(m_seq(x).Name, "[", "]"), " R"))
 
             ' bah. just record an update; don't try to change state here (it upsets vixen)
             Select Case e.Button
@@ -67,8 +67,8 @@ Partial Public Class GridEditorPlayback
                     ' The gradient fills the whole start-to-finish range, but only when the
                     ' current frame lies inside it.
                     If GradOnOffToolStripMenuItem.Checked And m_curframe >= m_gradstartframe And m_curframe <= m_gradfinishframe Then
-                        For tmp = m_gradstartframe To m_gradfinishframe
-                            SetPixelColor(x, MakeGradient(tmp), tmp)
+                        For frame = m_gradstartframe To m_gradfinishframe
+                            SetPixelColor(x, MakeGradient(frame), frame)
                         Next
                     Else
                         SetPixelColor(x, colorToolStripSplitButton.BackColor, m_curframe)
@@ -81,7 +81,7 @@ Partial Public Class GridEditorPlayback
             End Select
         Next
         ' Drops the leading ", ". The cell's channel list must hold at least one entry.
-        statusToolStripLabel.Text = "mouse on " & stb.ToString(2, stb.Length - 2)
+        statusToolStripLabel.Text = "mouse on " & channelNames.ToString(2, channelNames.Length - 2)
 
         If (updated) Then
             UpdateWith(CurrentFrame(), True)
@@ -133,7 +133,6 @@ Partial Public Class GridEditorPlayback
 
         Dim itm = MyExt.NameOf(sender)
         Dim frm As Integer
-        Dim msg As String
 
         ' Strips the "ToolXxx" suffix. For example, "nextFrameToolStripButton" becomes
         ' "nextFrame". Option Compare Text makes the cases case-insensitive.
@@ -148,13 +147,12 @@ Partial Public Class GridEditorPlayback
                 m_curframe = timelineToolStripTrackBar.Value
             Case "currentFrame"
                 ' timestamp or frame number ok.
-                frm = Time2Frame(CType(currentFrameToolStripTextBox, ToolStripControlHost).Text)
+                frm = Time2Frame(currentFrameToolStripTextBox.Text)
 
-                DebugMsg("frame/time entered: " & CType(currentFrameToolStripTextBox, ToolStripControlHost).Text & " => frame " & frm)
+                DebugMsg("frame/time entered: " & currentFrameToolStripTextBox.Text & " => frame " & frm)
                 ' Valid frames run from 0 to TotalEventPeriods - 1.
                 If frm < 0 Or frm >= m_seq.TotalEventPeriods Then
-                    msg = String.Empty
-                    MessageBox.Show("Invalid frame number or time: '" & CType(currentFrameToolStripTextBox, ToolStripControlHost).Text & "'.  Please re-enter." & msg, "Invalid", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                    MessageBox.Show("Invalid frame number or time: '" & currentFrameToolStripTextBox.Text & "'.  Please re-enter.", "Invalid", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                     ' focus on current
                     ActiveControl = currentFrameToolStripTextBox.Control
                     Return
@@ -168,15 +166,15 @@ Partial Public Class GridEditorPlayback
                 m_curframe += 1
                 ' Any non-zero channel in the edited range means the frame already has data, so it
                 ' is shown as it is.
-                For tmpchan As Integer = m_startChannel To m_endChannel
-                    If m_seq.EventValues(tmpchan, m_curframe) <> 0 Then
+                For ch As Integer = m_startChannel To m_endChannel
+                    If m_seq.EventValues(ch, m_curframe) <> 0 Then
                         GoTo gotframe
                     End If
                 Next
 
                 ' the new frame is empty, so carry the previous frame's values over.
-                For tmpchan As Integer = m_startChannel To m_endChannel
-                    m_seq.EventValues(tmpchan, m_curframe) = m_seq.EventValues(tmpchan, m_curframe - 1)
+                For ch As Integer = m_startChannel To m_endChannel
+                    m_seq.EventValues(ch, m_curframe) = m_seq.EventValues(ch, m_curframe - 1)
                 Next
 
             Case "lastFrame"
@@ -266,70 +264,70 @@ L0:
 #Region "Paint handlers"
 
     Private Sub pictureBoxShowGrid_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles pictureBoxShowGrid.Paint
-        Dim tmpUint32 As UInt32
+        Dim cellValue As UInt32
         Dim xOffset, yOffset As Integer
-        Dim j2 As Integer
-        Dim jO As Integer
-        Dim i2 As Integer
-        Dim iO As Integer
-        Dim scalex As Integer
+        Dim row As Integer
+        Dim rowOverlap As Integer
+        Dim col As Integer
+        Dim colOverlap As Integer
+        Dim cellPitch As Integer
 
         e.Graphics.FillRectangle(Brushes.Transparent, pictureBoxShowGrid.ClientRectangle)
 
-        scalex = m_cellSize + 1
+        cellPitch = m_cellSize + 1
 
-        Dim drawcols = m_bkgImageBuffer.GetLength(0)
-        Dim drawrows = m_bkgImageBuffer.GetLength(1)
+        Dim rowCount = m_bkgImageBuffer.GetLength(0)
+        Dim colCount = m_bkgImageBuffer.GetLength(1)
 
 
         yOffset = 0
-        j2 = 0
-        jO = 0
-        Do While j2 < drawcols
+        row = 0
+        rowOverlap = 0
+        Do While row < rowCount
             xOffset = 0
 
             'if we find a alpha'd color, fill the rectangle area with the alpha'd color. Otherwise just plot the pixel.
-            i2 = 0
-            iO = 0
-            Do While i2 < drawrows
-                tmpUint32 = m_bkgImageBuffer(j2, i2)
+            col = 0
+            colOverlap = 0
+            Do While col < colCount
+                cellValue = m_bkgImageBuffer(row, col)
 
                 ' If the value has any alpha.. then draw.
-                If (tmpUint32 And &HFF000000) <> 0 Then
+                If (cellValue And &HFF000000) <> 0 Then
 
                     ' optimize: cache rects, then use drawrectangles
-                    If (tmpUint32 And &H80000000) <> 0 Then   ' if the top bit is set, then we are drawing a vixen color value
-                        Dim tmpACol As Integer
-                        tmpACol = tmpUint32 And &H7FFFFFFFL
+                    If (cellValue And &H80000000) <> 0 Then   ' if the top bit is set, then we are drawing a vixen color value
+                        Dim argb As Integer
+                        argb = cellValue And &H7FFFFFFFL
                         ' The low 31 bits plus Integer.MinValue gives the same bit pattern as a
                         ' signed Integer, so values above Integer.MaxValue convert without
                         ' overflow. For example, &HFF102030 becomes &H7F102030 + MinValue, which
                         ' is -15720400, the same 32 bits.
-                        tmpACol += Integer.MinValue
+                        argb += Integer.MinValue
 
-                        m_channelBrush.Color = Color.FromArgb(tmpACol)
+                        m_channelBrush.Color = Color.FromArgb(argb)
                     Else
                         'still maybe transparent, but not showing a vixen value
-                        m_channelBrush.Color = Color.FromArgb(tmpUint32)
+                        m_channelBrush.Color = Color.FromArgb(cellValue)
                     End If
 
                     e.Graphics.FillRectangle(m_channelBrush, xOffset, yOffset, m_cellSize, m_cellSize)
                 End If
                 ' hit detection rectangle
-                If m_outline.ContainsKey((i2 << 16) Or (j2)) Then
+                If m_outline.ContainsKey((col << 16) Or (row)) Then
                     ' The first row and column use offset 0 and every later one uses 1, so each
                     ' outline reaches back over the one-pixel gap it shares with the previous cell
                     ' instead of doubling it.
-                    e.Graphics.DrawRectangle(m_channelPen, xOffset - iO, yOffset - jO, m_cellSize + iO, m_cellSize + jO)
+                    e.Graphics.DrawRectangle(m_channelPen, xOffset - colOverlap, yOffset - rowOverlap, m_cellSize + colOverlap, m_cellSize + rowOverlap)
                 End If
 
-                i2 += 1
-                xOffset += scalex
-                iO = 1
+                col += 1
+                xOffset += cellPitch
+                colOverlap = 1
             Loop
-            j2 += 1
-            yOffset += scalex
-            jO = 1
+            row += 1
+            yOffset += cellPitch
+            rowOverlap = 1
         Loop
 
     End Sub
@@ -337,21 +335,21 @@ L0:
 
     Private Sub noteText_Changed(ByVal sender As Object, ByVal e As System.EventArgs) Handles notesTextBox.TextChangedAndLostFocus
         If String.IsNullOrEmpty(Me.Name) Then Return
-        Dim xnode As System.Xml.XmlNode
+        Dim noteNode As System.Xml.XmlNode
         Dim txt As String
         Dim spec As String
 
         If String.IsNullOrEmpty(CType(sender, TextBox).Text.Trim) Then
             ' remove note on this frame (if any)
-            Dim tmp = FindPreviousNoteFrame(m_curframe)
-            DebugMsg("remove node " & tmp & ", time " & Frame2Time(tmp))
-            If tmp < 0 Then
+            Dim noteFrame = FindPreviousNoteFrame(m_curframe)
+            DebugMsg("remove node " & noteFrame & ", time " & Frame2Time(noteFrame))
+            If noteFrame < 0 Then
                 Return ' already removed
             End If
 
             'cant just remove by name; must remove specific note by xpath. note that the name of the ids is very important (must be "id")
-            m_notesNode.RemoveChild(m_notesNode.SelectSingleNode(String.Format("Note[@grid='{0}' and @time='{1}']", m_setupNode.Attributes("id").Value, Frame2Time(tmp))))
-            m_notes.Remove(tmp)
+            m_notesNode.RemoveChild(m_notesNode.SelectSingleNode(String.Format("Note[@grid='{0}' and @time='{1}']", m_setupNode.Attributes("id").Value, Frame2Time(noteFrame))))
+            m_notes.Remove(noteFrame)
         Else
             ' new note (or update current note).
             txt = notesTextBox.Text
@@ -364,14 +362,14 @@ L0:
             End If
 
             ' An existing note for this frame is updated in place, so no duplicate node is added.
-            xnode = m_notesNode.SelectSingleNode(String.Format("Note[@grid='{0}' and @time='{1}']", m_setupNode.Attributes("id").Value, Frame2Time(m_curframe)))
-            If xnode IsNot Nothing Then
-                xnode.InnerText = txt
+            noteNode = m_notesNode.SelectSingleNode(String.Format("Note[@grid='{0}' and @time='{1}']", m_setupNode.Attributes("id").Value, Frame2Time(m_curframe)))
+            If noteNode IsNot Nothing Then
+                noteNode.InnerText = txt
             Else
-                xnode = Vixen.Xml.SetNewValue(m_notesNode, "Note", txt)
-                Vixen.Xml.SetAttribute(xnode, "time", Frame2Time(m_curframe))
-                Vixen.Xml.SetAttribute(xnode, "frame", m_curframe.ToString)
-                Vixen.Xml.SetAttribute(xnode, "grid", m_setupNode.Attributes("id").Value)
+                noteNode = Vixen.Xml.SetNewValue(m_notesNode, "Note", txt)
+                Vixen.Xml.SetAttribute(noteNode, "time", Frame2Time(m_curframe))
+                Vixen.Xml.SetAttribute(noteNode, "frame", m_curframe.ToString)
+                Vixen.Xml.SetAttribute(noteNode, "grid", m_setupNode.Attributes("id").Value)
             End If
             ' m_notes mirrors the XML notes, keyed by frame.
             If m_notes.ContainsKey(m_curframe) Then
@@ -477,15 +475,15 @@ L0:
         If m_readonly Then
             Return ' not allowed to change
         End If
-        If rc = DialogResult.None Then
+        If rc = ConfirmChanges Then
             SetPlaybackState(PlaybackState.Stopped, False)
             rc = MessageBox.Show(String.Format("Save {0} changes?", m_dirtydesc), Me.Text, MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question)
         End If
         Select Case rc
-            Case Windows.Forms.DialogResult.Cancel
+            Case KeepChanges
                 e.Cancel = True
 
-            Case Windows.Forms.DialogResult.No
+            Case NoChanges
                 m_dirty = rc
 
             Case Windows.Forms.DialogResult.Yes
@@ -535,14 +533,14 @@ L0:     MsgBox("Closing: " & Err.Description & " at " & Erl())
 
     ' wipes out the entire frame but doesn't save.
     Private Sub ClearFrame()
-        Dim x As UInt32
-        Dim tmpInt32 As Integer
+        Dim cell As UInt32
+        Dim ch As Integer
 
         ' clear all pixels in setup:
 
-        For Each x In m_outline.Keys
-            For Each tmpInt32 In m_outline(x)
-                SetPixelColor(tmpInt32 + m_startChannel, Color.Black, m_curframe)
+        For Each cell In m_outline.Keys
+            For Each ch In m_outline(cell)
+                SetPixelColor(ch + m_startChannel, Color.Black, m_curframe)
             Next
         Next
     End Sub
@@ -556,8 +554,8 @@ L0:     MsgBox("Closing: " & Err.Description & " at " & Erl())
         y = (pictureBoxShowGrid.Height) \ (m_cellSize + 1)
 
         Dim bm As New Bitmap(x, y)
-        Dim bit = Graphics.FromImage(bm)
-        bit.FillRectangle(Brushes.Black, 0, 0, x, y) ' are empty bitmaps white by default?  apparently.
+        Dim g = Graphics.FromImage(bm)
+        g.FillRectangle(Brushes.Black, 0, 0, x, y) ' are empty bitmaps white by default?  apparently.
 
         Dim brush = New SolidBrush(Color.Black)
         For Each k In m_outline.Keys
@@ -571,14 +569,14 @@ L0:     MsgBox("Closing: " & Err.Description & " at " & Erl())
                 Dim xx = CInt(k >> 16)
                 Dim yy = CInt(k And UInt16.MaxValue)
 
-                bit.FillRectangle(brush, xx, yy, 1, 1)
+                g.FillRectangle(brush, xx, yy, 1, 1)
                 ' Only the first non-black channel of a cell sets its pixel, and all-black cells
                 ' keep the black background.
                 Exit For
             Next
         Next
         brush.Dispose()
-        bit.Dispose()
+        g.Dispose()
 
         Clipboard.SetDataObject(bm, True)
         bm.Dispose()
@@ -597,7 +595,6 @@ L0:     MsgBox("Closing: " & Err.Description & " at " & Erl())
         Dim bytes As Integer
         Dim w As Integer
         Dim h As Integer
-        Dim rowsize As Integer
         Dim bitValues() As Byte
 
         If Not Clipboard.ContainsData(DataFormats.Bitmap) Then
@@ -612,10 +609,10 @@ L0:     MsgBox("Closing: " & Err.Description & " at " & Erl())
 
         Dim lowX As Integer = w
         Dim lowY As Integer = h
-        Dim tmpKey As UInt32
-        For Each tmpKey In m_outline.Keys
-            lowX = System.Math.Min(CInt(tmpKey >> 16), lowX)
-            lowY = System.Math.Min(CInt(tmpKey And UInt16.MaxValue), lowY)
+        Dim cell As UInt32
+        For Each cell In m_outline.Keys
+            lowX = System.Math.Min(CInt(cell >> 16), lowX)
+            lowY = System.Math.Min(CInt(cell And UInt16.MaxValue), lowY)
         Next
         If lowX = w And lowY = h Then
             ' dangerous to presume, but this is only possible if it's an empty outline.
@@ -635,7 +632,6 @@ L0:     MsgBox("Closing: " & Err.Description & " at " & Erl())
         bitdata = bm.LockBits(New Drawing.Rectangle(0, 0, w, h), Imaging.ImageLockMode.ReadOnly, Imaging.PixelFormat.Format24bppRgb)
 
 
-        rowsize = bitdata.Stride
         ' Abs(Stride) keeps the size positive when the bitmap is stored bottom-up.
         bytes = Math.Abs(bitdata.Stride) * bitdata.Height
         ReDim bitValues(bytes - 1)
@@ -665,8 +661,7 @@ L0:     MsgBox("Closing: " & Err.Description & " at " & Erl())
 
             ' there is currently no concept of a vertical channel outline in vixen, so apply the color to every channel of the cell.
             For Each ch In m_outline(refKey)
-                Dim tmpInt = ch + m_startChannel
-                SetPixelColor(tmpInt, pasteColor, m_curframe)
+                SetPixelColor(ch + m_startChannel, pasteColor, m_curframe)
             Next
 
         Next

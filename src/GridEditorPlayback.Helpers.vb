@@ -6,7 +6,7 @@ Imports Vixen
 Partial Public Class GridEditorPlayback
 	Inherits OutputPlugInUIBase
 
-#Region "Variables"
+#Region "Playback state"
 
 	Private Sub SetPlaybackState(ByVal state As PlaybackState, Optional ByVal first As Boolean = False)
 		Select Case state
@@ -52,7 +52,7 @@ Partial Public Class GridEditorPlayback
 		End If
 		Return 0
 	End Function
-	Private Sub Recalc(ByRef m_channelValues() As Byte)
+	Private Sub Recalc(ByRef channelValues() As Byte)
 		' Any exception, such as an index past the end of a partial last channel group, jumps
 		' to err and is only logged, so the buffer can be left half drawn.
 		On Error GoTo err
@@ -75,9 +75,9 @@ Partial Public Class GridEditorPlayback
 		Dim ch As Integer
 
 		DebugMsg("recalc: " & w & "x" & h & ", #channels " & _
-				 (m_endChannel - m_startChannel + 1) & " vs. " & m_channelValues.Length & ": " & DumpHex(m_channelValues, m_channelValues.Length, 1024) & _
+				 (m_endChannel - m_startChannel + 1) & " vs. " & channelValues.Length & ": " & DumpHex(channelValues, channelValues.Length, 1024) & _
 				 ", #preview ents " & m_previewBitmaps.Count)
-111:		For ch = 1 To m_channelValues.Length Step Math.Min(m_chwidth, 4)
+111:		For ch = 1 To channelValues.Length Step Math.Min(m_chwidth, 4)
 			chStart = ch
 			If m_chwidth > 1 Then ' round down 
 				' Starts snap to multiples of the step plus one. With m_chwidth = 5 the step
@@ -92,21 +92,21 @@ Partial Public Class GridEditorPlayback
 						' A single channel tints its configured color by intensity: value 128
 						' with R = 200 gives 128*200/255 = 100.4, stored as 100.
 						c = Color.FromArgb(255,
-										   CByte(CInt(m_channelValues(chStart - 1)) * m_channelColors(chStart - 1).R / &HFF),
-										   CByte(CInt(m_channelValues(chStart - 1)) * m_channelColors(chStart - 1).G / &HFF),
-										   CByte(CInt(m_channelValues(chStart - 1)) * m_channelColors(chStart - 1).B / &HFF))
+										   CByte(CInt(channelValues(chStart - 1)) * m_channelColors(chStart - 1).R / &HFF),
+										   CByte(CInt(channelValues(chStart - 1)) * m_channelColors(chStart - 1).G / &HFF),
+										   CByte(CInt(channelValues(chStart - 1)) * m_channelColors(chStart - 1).B / &HFF))
 					Case 2
-						c = Color.FromArgb(255, m_channelValues(chStart - 1), m_channelValues(chStart), 0)
+						c = Color.FromArgb(255, channelValues(chStart - 1), channelValues(chStart), 0)
 					Case 3
-						c = Color.FromArgb(255, m_channelValues(chStart - 1), m_channelValues(chStart), m_channelValues(chStart + 1))
+						c = Color.FromArgb(255, channelValues(chStart - 1), channelValues(chStart), channelValues(chStart + 1))
 					Case 4
 						' The fourth channel is white and raises each of R, G and B to at
 						' least its own level.
-						c = Color.FromArgb(255, Math.Max(m_channelValues(chStart - 1), m_channelValues(chStart + 2)), Math.Max(m_channelValues(chStart), m_channelValues(chStart + 2)), Math.Max(m_channelValues(chStart + 1), m_channelValues(chStart + 2)))
+						c = Color.FromArgb(255, Math.Max(channelValues(chStart - 1), channelValues(chStart + 2)), Math.Max(channelValues(chStart), channelValues(chStart + 2)), Math.Max(channelValues(chStart + 1), channelValues(chStart + 2)))
 					Case 5
 						' With five channels, white is the third channel and blue the fourth.
 						' This matches the offsets SetPixelColor writes.
-						c = Color.FromArgb(255, Math.Max(m_channelValues(chStart - 1), m_channelValues(chStart + 1)), Math.Max(m_channelValues(chStart), m_channelValues(chStart + 1)), Math.Max(m_channelValues(chStart + 2), m_channelValues(chStart + 1)))
+						c = Color.FromArgb(255, Math.Max(channelValues(chStart - 1), channelValues(chStart + 1)), Math.Max(channelValues(chStart), channelValues(chStart + 1)), Math.Max(channelValues(chStart + 2), channelValues(chStart + 1)))
 				End Select
 
 				' are any of the this channels' color components non-black?
@@ -115,14 +115,14 @@ Partial Public Class GridEditorPlayback
 
 					' for every spot in every preview event that involves this channel number, compute & set max color component
 1122:					For Each p In m_previewBitmaps(chStart - 1)
-116:						y = CInt(p >> 16)
-						' The low 16 bits are x and the high 16 bits are y. Points outside the
+116:						x = CInt(p >> 16)
+						' The high 16 bits are x and the low 16 bits are y. Points outside the
 						' buffer bounds are skipped rather than indexed.
-						x = CInt(p) And &HFFFF
-						If Not y < w Or Not x < h Then
+						y = CInt(p) And &HFFFF
+						If Not x < w Or Not y < h Then
 							Continue For ' this point is off my screen
 						End If
-						i = m_bkgImageBuffer(x, y)
+						i = m_bkgImageBuffer(y, x)
 
 117:						red = CByte(Math.Max((i >> 16) And &HFFL, c.R))
 						green = CByte(Math.Max((i >> 8) And &HFFL, c.G))
@@ -134,7 +134,7 @@ Partial Public Class GridEditorPlayback
 
 						' set background color at this point to the brightest components found here
 118:						i = (CUInt(alpha) << 24) + (CUInt(red) << 16) + (CUInt(green) << 8) + blue
-120:						m_bkgImageBuffer(x, y) = i
+120:						m_bkgImageBuffer(y, x) = i
 					Next
 				End If
 			End If
@@ -416,8 +416,7 @@ err:
 
 		' A "?" suffix marks a time taken without the host time control.
 		tssuffix = MyExt.IIf(vixtime, String.Empty, "?").ToString()
-		Dim ts As String = String.Format("{0}{1} ({2})", Frame2Time(m_curframe), tssuffix, m_curframe)
-		currentFrameToolStripTextBox.TextSilentlyChange = ts
+		currentFrameToolStripTextBox.TextSilentlyChange = String.Format("{0}{1} ({2})", Frame2Time(m_curframe), tssuffix, m_curframe)
 		timelineToolStripTrackBar.Value = m_curframe
 		If StartedRecently() Then playbackToolStrip.Refresh()
 		If Not m_bkimgScroll Is Nothing Then
@@ -447,11 +446,11 @@ err:
 		If String.IsNullOrEmpty(desc) Then
 			m_dirtydesc = String.Empty
 			' No description marks the editor clean. Any description marks it unsaved with
-			' DialogResult.None.
-			m_dirty = DialogResult.No
+			' ConfirmChanges.
+			m_dirty = NoChanges
 		Else
 			DebugMsg("dirty: " & Text & " " & desc)
-			m_dirty = DialogResult.None
+			m_dirty = ConfirmChanges
 			' A description whose text before "(" already appears is not added twice.
 			If (m_dirtydesc.IndexOf(LeftOf(desc, "(")) <> -1) Then Return
 			If String.IsNullOrEmpty(m_dirtydesc) Then
@@ -470,15 +469,13 @@ err:
 
 	Private Sub SetPixelColor(ByVal chnum As Integer, ByVal c As Color, ByVal frame As Integer)
 		Dim blueOffset As Integer
-		Dim value As Byte
 		Try
 			DebugMsg("set ch " & chnum & "..+" & m_chwidth & "/" & m_startChannel & ".." & m_endChannel & ", frame " & m_curframe & "/" & m_seq.TotalEventPeriods & " to color " & ColorName(c, True))
 			'set the nearest byte in each channel to the color of this pixel,
 			'putting the greatest intensity in the first appropriate channel
 			If m_chwidth = 1 Then
 				' one-color channel has no RGB info, use greatest intensity as value
-				value = CByte((Math.Max(c.R, Math.Max(c.G, c.B))))
-				m_seq.EventValues(chnum, frame) = value
+				m_seq.EventValues(chnum, frame) = CByte((Math.Max(c.R, Math.Max(c.G, c.B))))
 			Else
 				' With five channels blue is at +3 and white at +2; with four, blue is at +2
 				' and white at +3.

@@ -61,12 +61,12 @@ Partial Public Class GridEditorPlayback
                             For Each ts As Control In p.Controls
                                 If TypeOf ts Is ToolStrip Then
                                     If ts.Name = "ToolStripText" Then
-                                        Dim f As Boolean = False
+                                        Dim timeIsNext As Boolean = False
                                         ' The time is the first label after the one reading
                                         ' "Execution point:".
                                         For Each tsi In CType(ts, ToolStrip).Items
                                             If TypeOf tsi Is ToolStripLabel Then
-                                                If f Then
+                                                If timeIsNext Then
                                                     m_vixtime = CType(tsi, ToolStripLabel)
                                                     ' Both strips may come in either order: whichever is
                                                     ' found first exits its loop, and the function
@@ -77,7 +77,7 @@ Partial Public Class GridEditorPlayback
                                                     Return True     'basic stuff found : or added to future needs
                                                 Else
                                                     If CType(tsi, ToolStripLabel).Text = "Execution point:" Then
-                                                        f = True     'next label has time
+                                                        timeIsNext = True     'next label has time
                                                     End If
                                                 End If
                                             End If
@@ -181,8 +181,7 @@ Partial Public Class GridEditorPlayback
         ''' </summary>
         Private Function IsBadChannelIndex(ByVal inx As Integer) As Boolean
             If inx >= 0 And inx < m_seq.ChannelCount Then Return False
-            Dim str = String.Format("bad ch inx: {0}/{1}", inx, m_seq.ChannelCount)
-            DebugMsg(str)
+            DebugMsg(String.Format("bad ch inx: {0}/{1}", inx, m_seq.ChannelCount))
             Return True
         End Function
         ''' <summary>
@@ -190,8 +189,7 @@ Partial Public Class GridEditorPlayback
         ''' </summary>
         Private Function IsBadFrameIndex(ByVal frame As Integer) As Boolean
             If frame >= 0 And frame < m_seq.TotalEventPeriods Then Return False
-            Dim str = String.Format("bad fr inx: {0}/{1}", frame, m_seq.TotalEventPeriods)
-            DebugMsg(str)
+            DebugMsg(String.Format("bad fr inx: {0}/{1}", frame, m_seq.TotalEventPeriods))
             Return True
         End Function
         Public Sub Save()

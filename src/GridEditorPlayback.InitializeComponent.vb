@@ -67,7 +67,7 @@ Partial Public Class GridEditorPlayback
         Me.fxToolStripSplitButton = New System.Windows.Forms.ToolStripSplitButton
         Me.fadeFXToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.scrollFXToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
-        Me.zoomFXTStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
+        Me.zoomFXToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.rotateFXToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.otherFXToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.toolStripSeparator4 = New System.Windows.Forms.ToolStripSeparator
@@ -568,7 +568,7 @@ Partial Public Class GridEditorPlayback
         'fxToolStripSplitButton
         '
         Me.fxToolStripSplitButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
-        Me.fxToolStripSplitButton.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.fadeFXToolStripMenuItem, Me.scrollFXToolStripMenuItem, Me.zoomFXTStripMenuItem, Me.rotateFXToolStripMenuItem, Me.otherFXToolStripMenuItem, Me.toolStripSeparator4, Me.durationFXToolStripLabelledUpDown, Me.gradientFXToolStripMenuItem})
+        Me.fxToolStripSplitButton.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.fadeFXToolStripMenuItem, Me.scrollFXToolStripMenuItem, Me.zoomFXToolStripMenuItem, Me.rotateFXToolStripMenuItem, Me.otherFXToolStripMenuItem, Me.toolStripSeparator4, Me.durationFXToolStripLabelledUpDown, Me.gradientFXToolStripMenuItem})
         Me.fxToolStripSplitButton.Image = CType(resources.GetObject("fxToolStripSplitButton.Image"), System.Drawing.Image)
         Me.fxToolStripSplitButton.ImageTransparentColor = System.Drawing.Color.Magenta
         Me.fxToolStripSplitButton.Name = "fxToolStripSplitButton"
@@ -590,12 +590,12 @@ Partial Public Class GridEditorPlayback
         Me.scrollFXToolStripMenuItem.Size = New System.Drawing.Size(139, 22)
         Me.scrollFXToolStripMenuItem.Text = "Scroll"
         '
-        'zoomFXTStripMenuItem
+        'zoomFXToolStripMenuItem
         '
-        Me.zoomFXTStripMenuItem.CheckOnClick = True
-        Me.zoomFXTStripMenuItem.Name = "zoomFXTStripMenuItem"
-        Me.zoomFXTStripMenuItem.Size = New System.Drawing.Size(139, 22)
-        Me.zoomFXTStripMenuItem.Text = "Zoom"
+        Me.zoomFXToolStripMenuItem.CheckOnClick = True
+        Me.zoomFXToolStripMenuItem.Name = "zoomFXToolStripMenuItem"
+        Me.zoomFXToolStripMenuItem.Size = New System.Drawing.Size(139, 22)
+        Me.zoomFXToolStripMenuItem.Text = "Zoom"
         '
         'rotateFXToolStripMenuItem
         '

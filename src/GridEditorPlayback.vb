@@ -29,9 +29,8 @@ Partial Public Class GridEditorPlayback
         m_setupNode = Nothing
         m_notesNode = Nothing
         m_playbackSettings = Nothing
-        ' m_dirty equal to DialogResult.None is the ConfirmChanges state, so this log shows True
-        ' when edits are still waiting for a save prompt.
-        MyExt.DebugMsg("dispose, dirty? " & (m_dirty = DialogResult.None) & " " & m_dirtydesc)
+        ' This log shows True when edits are still waiting for a save prompt.
+        MyExt.DebugMsg("dispose, dirty? " & (m_dirty = ConfirmChanges) & " " & m_dirtydesc)
         ' The designer container is disposed only on an explicit Dispose call, not when running
         ' from a finalizer.
         If disposing AndAlso (Not components Is Nothing) Then
