@@ -1055,11 +1055,11 @@ L0:     '###10### Throws an error up the call stack
         End If
 
         '## load bitmap, clip to picturebox grid size
-        Dim hostmap As Bitmap = CType(Clipboard.GetDataObject.GetData(DataFormats.Bitmap), Bitmap)
+        Dim clipboardBitmap As Bitmap = CType(Clipboard.GetDataObject.GetData(DataFormats.Bitmap), Bitmap)
         ' Only the part that fits is read. Example: a 64 x 32 grid, origin (5,3) and a 100 x 10
         ' bitmap give 59 x 10.
-        w = Math.Min(hostmap.Width, w - relx)
-        h = Math.Min(hostmap.Height, h - rely)
+        w = Math.Min(clipboardBitmap.Width, w - relx)
+        h = Math.Min(clipboardBitmap.Height, h - rely)
 
         'channels are interpreted pixel per pixel, not cell per cell
         Dim bd As System.Drawing.Imaging.BitmapData
@@ -1069,7 +1069,7 @@ L0:     '###10### Throws an error up the call stack
         Dim row As Byte()
 
         '## this call locks bitmap in place and gets information about memory
-        bd = hostmap.LockBits(New Rectangle(0, 0, w, h), _
+        bd = clipboardBitmap.LockBits(New Rectangle(0, 0, w, h), _
                               Imaging.ImageLockMode.ReadOnly, _
                               Imaging.PixelFormat.Format24bppRgb)
 
@@ -1151,10 +1151,10 @@ L0:     '###10### Throws an error up the call stack
         End If
 
         '## cleanup
-        hostmap.UnlockBits(bd)
+        clipboardBitmap.UnlockBits(bd)
         row = Nothing
         bd = Nothing
-        hostmap.Dispose()
+        clipboardBitmap.Dispose()
 
         '## re-draw pictureboxes
         Me.pictureBoxSetupGrid.Refresh()
@@ -1224,7 +1224,7 @@ L0:     '###10### Throws an error up the call stack
         If Me.m_bkgImageBitmap Is Nothing Then Exit Sub
 
         'ensure original is not modified
-        Dim brtbit As Image = New Bitmap(Me.m_bkgImageBitmap)
+        Dim brightened As Image = New Bitmap(Me.m_bkgImageBitmap)
 
         ' The fifth matrix row adds value to red, green and blue on a 0..1 scale. Example: +0.5
         ' lifts each channel by half of full intensity; -1 gives black and +1 gives white. Only
@@ -1237,24 +1237,24 @@ L0:     '###10### Throws an error up the call stack
                                                      New Single() {0, 0, 0, 1, 0}, _
                                                      New Single() {value, value, value, 0, 1}})
 
-        Dim gfx As Graphics = Graphics.FromImage(brtbit)
+        Dim gfx As Graphics = Graphics.FromImage(brightened)
         Dim attributes As ImageAttributes = New ImageAttributes()
 
         attributes.SetColorMatrix(cmap)
-        gfx.DrawImage(brtbit, _
+        gfx.DrawImage(brightened, _
                       New Rectangle(0, 0, _
-                                    brtbit.Width, _
-                                    brtbit.Height), _
+                                    brightened.Width, _
+                                    brightened.Height), _
                                     0, 0, _
-                                    brtbit.Width, _
-                                    brtbit.Height, _
+                                    brightened.Width, _
+                                    brightened.Height, _
                                     GraphicsUnit.Pixel, attributes)
         gfx.Dispose()
         attributes.Dispose()
 
         ' The copy it replaces is disposed.
         Dim shown As Image = Me.pictureBoxSetupGrid.BackgroundImage
-        Me.pictureBoxSetupGrid.BackgroundImage = brtbit
+        Me.pictureBoxSetupGrid.BackgroundImage = brightened
         If shown IsNot Nothing Then shown.Dispose()
     End Sub
 
@@ -1606,15 +1606,15 @@ L0:     '###10### Throws an error up the call stack
         Me.respectOrderToolStripMenuItem.Checked = m_setupData.GetBoolean(m_setupNode, "RedirectOutputs", False)
 
         '## declare XML high-level variables
-        Dim setupNode As Xml.XmlNode
+        Dim displayNode As Xml.XmlNode
         Dim gridrows As Integer, gridcolumns As Integer
         Dim databin As Byte()
 
-        setupNode = m_setupNode.SelectSingleNode("Display")
-        If Not setupNode Is Nothing Then
-            gridrows = Convert.ToInt32(setupNode.SelectSingleNode("Height").InnerText)
-            gridcolumns = Convert.ToInt32(setupNode.SelectSingleNode("Width").InnerText)
-            m_cellSize = Convert.ToInt32(setupNode.SelectSingleNode("PixelSize").InnerText)
+        displayNode = m_setupNode.SelectSingleNode("Display")
+        If Not displayNode Is Nothing Then
+            gridrows = Convert.ToInt32(displayNode.SelectSingleNode("Height").InnerText)
+            gridcolumns = Convert.ToInt32(displayNode.SelectSingleNode("Width").InnerText)
+            m_cellSize = Convert.ToInt32(displayNode.SelectSingleNode("PixelSize").InnerText)
         Else
             ' Without a Display node, the grid defaults to 64 x 32 cells of size 8.
             gridrows = 32
@@ -1630,9 +1630,9 @@ L0:     '###10### Throws an error up the call stack
         'fetch window sizes if any
         Dim wwidth As Integer = Me.ClientSize.Width
         Dim wheight As Integer = Me.ClientSize.Height
-        If setupNode IsNot Nothing Then
-            wwidth = m_setupData.GetInteger(setupNode, "WindowWidth", Me.ClientSize.Width)
-            wheight = m_setupData.GetInteger(setupNode, "WindowHeight", Me.ClientSize.Height)
+        If displayNode IsNot Nothing Then
+            wwidth = m_setupData.GetInteger(displayNode, "WindowWidth", Me.ClientSize.Width)
+            wheight = m_setupData.GetInteger(displayNode, "WindowHeight", Me.ClientSize.Height)
         End If
         Me.ClientSize = New Size(wwidth, wheight)
 
@@ -1646,10 +1646,10 @@ L0:     '###10### Throws an error up the call stack
         Else
             Me.SetBackground(Nothing)
         End If
-        If setupNode IsNot Nothing Then
+        If displayNode IsNot Nothing Then
             ' Setting Value to its current value raises no ValueChanged, so the handler is called
             ' directly to apply the stored brightness.
-            Me.brightnessTrackBar.Value = m_setupData.GetInteger(setupNode, "Brightness", 10)
+            Me.brightnessTrackBar.Value = m_setupData.GetInteger(displayNode, "Brightness", 10)
             brightnessTrackBar_ValueChanged(Nothing, Nothing)
         End If
 
@@ -1674,17 +1674,17 @@ L0:     '###10### Throws an error up the call stack
 
         Dim chwidth As Integer = GridChannelWidth()
         Dim i As Integer
-        For Each e As Xml.XmlNode In m_setupNode.SelectNodes("Channels/Channel")
+        For Each channelNode As Xml.XmlNode In m_setupNode.SelectNodes("Channels/Channel")
             ' "number" is the absolute channel number. Each Channel's text is base64 of packed
             ' cell keys, 4 bytes each in BitConverter order; a length that is not a multiple of 4
             ' makes ToUInt32 throw at the tail.
-            i = Convert.ToInt32(e.Attributes("number").Value)
+            i = Convert.ToInt32(channelNode.Attributes("number").Value)
 
             'ignore channels outside our range
             If (i < m_startChannel) Or (i > m_endChannel) Then Continue For
 
             Dim l As New List(Of UInt32)
-            Dim b As Byte() = Convert.FromBase64String(e.InnerText)
+            Dim b As Byte() = Convert.FromBase64String(channelNode.InnerText)
             Dim j As Integer = 0
             While j < b.Length
                 l.Add(BitConverter.ToUInt32(b, j))
@@ -1702,8 +1702,8 @@ L0:     '###10### Throws an error up the call stack
                 m_previewBitmaps(pointIndex) = l
             Else
                 For j = 1 To l.Count
-                    Dim myl As List(Of UInt32) = m_previewBitmaps(pointIndex)
-                    If Not myl.Contains(l(j - 1)) Then myl.Add(l(j - 1))
+                    Dim merged As List(Of UInt32) = m_previewBitmaps(pointIndex)
+                    If Not merged.Contains(l(j - 1)) Then merged.Add(l(j - 1))
                 Next
             End If
         Next
@@ -1720,19 +1720,19 @@ L0:     '###10### Throws an error up the call stack
     Private Sub UpdateWndSize()
         '## centers "small" images in the dialog, sets brightness controls
         'under picturebox
-        Dim relatetol As New Point(0, 0)
+        Dim topLeft As New Point(0, 0)
 
         ' A picture box smaller than the panel is centred. A larger one sits at (0,0) and scrolls
         ' through the panel's AutoScroll.
         If Me.pictureBoxSetupGrid.Width < Me.panelPictureBoxContainer.Width Then
-            relatetol.X = (Me.panelPictureBoxContainer.Width - Me.pictureBoxSetupGrid.Width) / 2 + _
+            topLeft.X = (Me.panelPictureBoxContainer.Width - Me.pictureBoxSetupGrid.Width) / 2 + _
                             Me.ClientRectangle.Left
         End If
         If Me.pictureBoxSetupGrid.Height < Me.panelPictureBoxContainer.Height Then
-            relatetol.Y = (Me.panelPictureBoxContainer.Height - Me.pictureBoxSetupGrid.Height) / 2 + _
+            topLeft.Y = (Me.panelPictureBoxContainer.Height - Me.pictureBoxSetupGrid.Height) / 2 + _
                             Me.ClientRectangle.Top
         End If
-        Me.pictureBoxSetupGrid.Location = relatetol
+        Me.pictureBoxSetupGrid.Location = topLeft
 
         Me.brightnessTrackBar.Left = (Me.ClientSize.Width - Me.brightnessTrackBar.Width) \ 2
         Me.labelBrightness.Left = Me.brightnessTrackBar.Left
@@ -1745,7 +1745,7 @@ L0:     '###10### Throws an error up the call stack
     ''' </summary>
     Private Sub UpdateSetup(ByVal toPreview As Boolean)
         '## set form state
-        m_dirty = Windows.Forms.DialogResult.Cancel
+        m_dirty = KeepChanges
 
         '## allow flexible destination node - setup or adjustable preview
         Dim destnode As Xml.XmlNode = m_setupNode
@@ -1835,9 +1835,9 @@ L0:     '###10### Throws an error up the call stack
             Dim destchnl As Xml.XmlNode = Vixen.Xml.GetNodeAlways(destnode, "Channels")
             If Not toPreview Then destchnl = Vixen.Xml.GetEmptyNodeAlways(destnode, "Channels")
             Dim channels As New List(Of Byte)
-            For Each cnt As Integer In m_previewBitmaps.Keys
+            For Each pixelIndex As Integer In m_previewBitmaps.Keys
                 channels.Clear()
-                For Each pixel As UInt32 In m_previewBitmaps(cnt)
+                For Each pixel As UInt32 In m_previewBitmaps(pixelIndex)
                     channels.AddRange(BitConverter.GetBytes(pixel))
                 Next
 
@@ -1849,7 +1849,7 @@ L0:     '###10### Throws an error up the call stack
                     Dim n As Xml.XmlNode = _
                         Vixen.Xml.SetNewValue(destchnl, "Channel", String.Empty)
                     'convert normalized/relative channel # to absolute channel #
-                    Dim newndx As Integer = m_startChannel + cnt * Math.Min(chwidth, 4) + i - 1
+                    Dim newndx As Integer = m_startChannel + pixelIndex * Math.Min(chwidth, 4) + i - 1
                     Vixen.Xml.SetAttribute(n, "number", newndx.ToString)
                     n.InnerText = Convert.ToBase64String(channels.ToArray)
                 Next
@@ -1961,7 +1961,7 @@ L0:     '###10### Throws an error up the call stack
         MessageBox.Show(summary, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Information)
 
         'dirty state
-        m_dirty = Windows.Forms.DialogResult.No
+        m_dirty = NoChanges
 
     End Sub
 
@@ -2035,7 +2035,7 @@ L0:     '###10### Throws an error up the call stack
     Private Sub Dirty(ByVal isdirty As Boolean)
         ' True sets ConfirmChanges (None) and false sets NoChanges (No). The preview items depend
         ' only on whether an adjustable preview was found.
-        m_dirty = IIf(isdirty, Windows.Forms.DialogResult.None, Windows.Forms.DialogResult.No)
+        m_dirty = IIf(isdirty, ConfirmChanges, NoChanges)
         Me.savetoPluginToolStripMenuItem.Enabled = isdirty
         Me.savetoPreviewToolStripMenuItem.Enabled = (Not m_adjprev Is Nothing)
         Me.fromPreviewToolStripMenuItem.Enabled = (Not m_adjprev Is Nothing)
