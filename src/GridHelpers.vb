@@ -21,16 +21,16 @@ Public Class GridHelpers
     End Function
 
     Public Shared Function FindAdjustablePreview(ByRef setupNode As XmlNode) As XmlNode
-        Dim ys As Boolean = False ' note:  we only use a yes file if it has a background image
+        Dim needsImage As Boolean = False ' note:  we only use a preview if it has a background image
         Dim bestPossible As XmlNode = Nothing
         ' Returns the first sibling PlugIn named "Adjustable preview", or Nothing when there is
         ' none.
-        For Each ym As XmlNode In setupNode.ParentNode.SelectNodes("PlugIn[@name='Adjustable preview']")
+        For Each preview As XmlNode In setupNode.ParentNode.SelectNodes("PlugIn[@name='Adjustable preview']")
             If bestPossible Is Nothing Then
-                bestPossible = ym
+                bestPossible = preview
             End If
-            If Not ys OrElse ym.SelectSingleNode("BackgroundImage").InnerText.Length > 0 Then
-                Return ym
+            If Not needsImage OrElse preview.SelectSingleNode("BackgroundImage").InnerText.Length > 0 Then
+                Return preview
             End If
         Next
         Return bestPossible

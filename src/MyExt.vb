@@ -44,8 +44,7 @@ Module MyExt
     End Sub
 
     Function IsShiftOn() As Boolean
-        Dim x = Control.ModifierKeys
-        Return (x And Keys.Shift) <> 0
+        Return (Control.ModifierKeys And Keys.Shift) <> 0
     End Function
 
     <System.Runtime.CompilerServices.Extension()> Function Left(ByVal str As System.String, ByVal len As Integer) As String
@@ -191,7 +190,7 @@ L0:
         ' This function dumps the hex value of the byte array, skipping repeats
         ' It doesn't dump out more than 4*MaxLen characters.
         Dim oBuf As New System.Text.StringBuilder
-        Dim lastval As Byte, lastcnt As Integer, FF As Boolean = False
+        Dim lastval As Byte, lastcnt As Integer
 
         lastval = 0
         lastcnt = 0

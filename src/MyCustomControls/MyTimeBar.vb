@@ -289,12 +289,12 @@ Public Class MyTimeBar
     ' (0 To 1 Step 1), and the second half tries slider 2 then 1 (1 To 0 Step -1). When stacked
     ' sliders both contain the point, the one tested first wins, so they can still be pulled
     ' apart.
-    Dim i1 As Integer = CInt(IIf(PointerValue <= PointerMiddle, 0, 1))
-    Dim i2 As Integer = CInt(IIf(PointerValue <= PointerMiddle, 1, 0))
+    Dim firstSlider As Integer = CInt(IIf(PointerValue <= PointerMiddle, 0, 1))
+    Dim lastSlider As Integer = CInt(IIf(PointerValue <= PointerMiddle, 1, 0))
     Dim iDirection As Integer = CInt(IIf(PointerValue <= PointerMiddle, 1, -1))
     '
     ' loop through pointers
-    For ix = i1 To i2 Step iDirection
+    For ix = firstSlider To lastSlider Step iDirection
       If m_SliderRect(ix).Contains(ea.Location) Then      ' is mouse inside slider?
         m_mouseOfs = CType(IIf(Orientation = Orientation.Horizontal, _
                                ea.Location.X - m_SliderRect(ix).Left, _
@@ -341,9 +341,9 @@ Public Class MyTimeBar
     ' draw aux shapes and lines 
     Dim br As Brush = New SolidBrush(TextColor)                      ' Solid Brush
     Dim pn As Pen = New Pen(br, 1.0F)                                ' Pen
-    Dim br1 As Brush = New SolidBrush(TickColor)                     ' Solid Brush
-    Dim pn1 As Pen = New Pen(br1, 1.0F)                              ' Solid Pen
-    Dim sf As StringFormat                                           ' StingFormat object
+    Dim tickBrush As Brush = New SolidBrush(TickColor)               ' Solid Brush
+    Dim tickPen As Pen = New Pen(tickBrush, 1.0F)                    ' Solid Pen
+    Dim sf As StringFormat                                           ' StringFormat object
         ' Twice the number of ticks, giving half-step slots so each tick sits centered in its
         ' cell. Example: Minimum 0, Maximum 10 and TickFrequency 1 give 2 * (10 + 1) = 22.
         Dim tickCount As Integer = 2 * CInt(Math.Round(CDbl(Maximum - Minimum) / CDbl(Math.Max(TickFrequency, 1)) + 1))
@@ -351,7 +351,7 @@ Public Class MyTimeBar
     ' draw main body
     Dim i As Integer
     Dim slen As Integer
-    Dim e1 As Integer
+    Dim tickLength As Integer
     Dim tickPos As Integer
     If (Orientation = Orientation.Horizontal) Then
 
@@ -359,48 +359,48 @@ Public Class MyTimeBar
             ' inner width of 220 with 22 slots gives 100, so odd slots 1, 3 ... 21 put 11 ticks at
             ' 10, 30 ... 210 px.
             slen = CInt(Math.Round(10 * (Width - Padding.Left - Padding.Right) / CDbl(tickCount)))
-            e1 = Height - Padding.Top - Padding.Bottom
+            tickLength = Height - Padding.Top - Padding.Bottom
 
       For i = 1 To tickCount Step 2
                 tickPos = CInt(Math.Round((i * slen) / 10.0R))
-                g.DrawLine(pn1, Padding.Left + tickPos, Padding.Top, Padding.Left + tickPos, Padding.Top + e1)
+                g.DrawLine(tickPen, Padding.Left + tickPos, Padding.Top, Padding.Left + tickPos, Padding.Top + tickLength)
       Next
         g.DrawLine(pn, Padding.Left, CInt(Math.Round(Height / 2.0R)), Width - Padding.Right, CInt(Math.Round(Height / 2.0R)))
     Else
             ' Vertical ticks are measured up from the bottom edge, matching values that grow
             ' upward.
             slen = CInt(Math.Round((10 * (Height - Padding.Top - Padding.Bottom)) / CDbl(tickCount)))
-            e1 = Width - Padding.Left - Padding.Right
+            tickLength = Width - Padding.Left - Padding.Right
       For i = 1 To tickCount Step 2
                 tickPos = CInt(Math.Round((i * slen) / 10.0R))
-                g.DrawLine(pn1, Padding.Left, Height - Padding.Bottom - tickPos, Padding.Left + e1, Height - Padding.Bottom - tickPos)
+                g.DrawLine(tickPen, Padding.Left, Height - Padding.Bottom - tickPos, Padding.Left + tickLength, Height - Padding.Bottom - tickPos)
             Next
             g.DrawLine(pn, CInt(Math.Round(Width / 2.0R)), Padding.Top, CInt(Math.Round(Width / 2.0R)), Height - Padding.Bottom)
     End If
 
         ' The tick pen and brush are finished. pn and br stay alive for slider outlines and debug
         ' text.
-        pn1.Dispose()
-    br1.Dispose()
+        tickPen.Dispose()
+    tickBrush.Dispose()
 
     ' draw pointers
     For i = 0 To 2 - 1
       If (m_SliderRect(i).Width > 0) And (m_SliderRect(i).Height > 0) Then    ' need anything ?
         ' The gradient runs across the pointer's thickness: top to bottom for a horizontal bar,
         ' left to right for a vertical one.
-        Dim sm = CType(IIf(Orientation = Orientation.Horizontal, _
+        Dim gradientMode = CType(IIf(Orientation = Orientation.Horizontal, _
                            Drawing2D.LinearGradientMode.Vertical, _
                            Drawing2D.LinearGradientMode.Horizontal), Drawing2D.LinearGradientMode)
         ' create appropriate Brush
-        Dim sbr As Brush                                    ' Brush for the slider
+        Dim sliderBrush As Brush                            ' Brush for the slider
         ' Equal colors need no gradient, so a solid brush is used.
         If m_SliderColor(2 * i) = m_SliderColor(2 * i + 1) Then
-          sbr = New SolidBrush(m_SliderColor(2 * i))
+          sliderBrush = New SolidBrush(m_SliderColor(2 * i))
         Else
-          sbr = New Drawing2D.LinearGradientBrush(m_SliderRect(i), _
+          sliderBrush = New Drawing2D.LinearGradientBrush(m_SliderRect(i), _
                                                   m_SliderColor(2 * i), _
                                                   m_SliderColor(2 * i + 1), _
-                                                  sm)
+                                                  gradientMode)
         End If
         ' create vertices
         Dim vertices() As Point
@@ -418,9 +418,9 @@ Public Class MyTimeBar
                                   New Point(m_SliderRect(i).Left + m_SliderRect(i).Width, m_SliderRect(i).Top + m_SliderRect(i).Height)}
         End If
         ' draw polygon and dispose of Brush
-        g.FillPolygon(sbr, vertices)
+        g.FillPolygon(sliderBrush, vertices)
         g.DrawPolygon(pn, vertices)
-        sbr.Dispose()                                       ' Dispose of Brush
+        sliderBrush.Dispose()                               ' Dispose of Brush
       End If
     Next
 
@@ -448,63 +448,62 @@ Public Class MyTimeBar
 
   ' DOES create a Value from a Point
   Private Function PointToValue(ByVal xy As Point) As Integer
-    ' Maps a mouse point to a value. p is the slider's leading edge measured from the track start
-    ' and l is the track length less one pointer; a zero range or track counts as 1. Example: inner
-    ' width 220 with a 22 px pointer, range 0..10 and a leading edge at 99 px give
+    ' Maps a mouse point to a value. edge is the slider's leading edge measured from the track
+    ' start and track is the track length less one pointer; a zero range or track counts as 1.
+    ' Example: inner width 220 with a 22 px pointer, range 0..10 and a leading edge at 99 px give
     ' Round(99 * 10 / 198) + 0 = 5.
-    Dim p As Integer                                            ' p value
-    Dim l As Integer                                            ' lenght
+    Dim edge As Integer                                         ' leading edge
+    Dim track As Integer                                        ' track length
     ' checks based on orientation
     If (Orientation = Orientation.Horizontal) Then
-      p = xy.X - m_mouseOfs - Padding.Left
+      edge = xy.X - m_mouseOfs - Padding.Left
             ' The track less one pointer, as ValToRect places the sliders.
-            l = Width - Padding.Left - Padding.Right - m_SliderRect(0).Width
+            track = Width - Padding.Left - Padding.Right - m_SliderRect(0).Width
 
     Else
             ' Measured up from the inner bottom, less the grab offset, so the slider's bottom edge
             ' follows the mouse.
-            p = CInt(Height - Padding.Bottom - xy.Y - m_mouseOfs)
-            l = Height - Padding.Top - Padding.Bottom - m_SliderRect(0).Height
+            edge = CInt(Height - Padding.Bottom - xy.Y - m_mouseOfs)
+            track = Height - Padding.Top - Padding.Bottom - m_SliderRect(0).Height
     End If
 
-    Return CInt(Math.Round((p * Math.Max(Maximum - Minimum, 1)) / CDbl(Math.Max(l, 1)) + Minimum))
+    Return CInt(Math.Round((edge * Math.Max(Maximum - Minimum, 1)) / CDbl(Math.Max(track, 1)) + Minimum))
   End Function
 
   ' DOES create a Rectangle for a Value
   Private Function ValToRect(ByVal val As Integer) As Rectangle
     ' based on orientation
         Dim tickCount As Integer = 2 * CInt(Math.Round(CDbl(Maximum - Minimum) / CDbl(Math.Max(TickFrequency, 1)) + 1))
-        ' e1 and e2 are the inner width and height inside Padding.
-        Dim e1 As Integer = Width - Padding.Left - Padding.Right
-        Dim e2 As Integer = Height - Padding.Top - Padding.Bottom
-        Dim len2 As Integer
+        Dim innerWidth As Integer = Width - Padding.Left - Padding.Right
+        Dim innerHeight As Integer = Height - Padding.Top - Padding.Bottom
+        Dim slen As Integer
         Dim p As Integer, d As Integer
     If (Orientation = Orientation.Horizontal) Then
       ' Slider thickness in tenths of a pixel: the track is split into tickCount - 2 slots, at least
       ' two, and the pointer is two slots wide. Example: inner width 220 with 22 slots gives 110, a
       ' 22 px pointer, never under 10 px.
-      len2 = CInt(Math.Round((10 * e1) / CDbl(Math.Max(tickCount - 2, 2))))
+      slen = CInt(Math.Round((10 * innerWidth) / CDbl(Math.Max(tickCount - 2, 2))))
       p = Padding.Left
             ' The value, clamped to Minimum..Maximum, is spread over the track less one pointer
             ' width, so at Maximum the pointer ends at the right inner edge. Example: (220 - 22) *
             ' 5 / 10 = 99 px for value 5.
-            p += CInt(Math.Round(((e1 - 2 * len2 / 10) * (Math.Max(Math.Min(val, Maximum), Minimum) - Minimum)) / CDbl(Math.Max(Maximum - Minimum, 1))))
+            p += CInt(Math.Round(((innerWidth - 2 * slen / 10) * (Math.Max(Math.Min(val, Maximum), Minimum) - Minimum)) / CDbl(Math.Max(Maximum - Minimum, 1))))
       ' The pointer leaves a tenth of the inner height above it and fills four fifths of that
       ' height.
       Return New Rectangle(p, _
-                           CInt(Math.Round(Padding.Top + e2 / 10.0R)), _
-                           CInt(Math.Round(Math.Max((2 * len2) / 10.0R, 10.0R))), _
-                           CInt(Math.Round(Math.Max((4 * e2) / 5.0R, 10.0R))))
+                           CInt(Math.Round(Padding.Top + innerHeight / 10.0R)), _
+                           CInt(Math.Round(Math.Max((2 * slen) / 10.0R, 10.0R))), _
+                           CInt(Math.Round(Math.Max((4 * innerHeight) / 5.0R, 10.0R))))
     Else
-            len2 = CInt(Math.Round((10 * e2) / CDbl(Math.Max(tickCount - 2, 2))))
+            slen = CInt(Math.Round((10 * innerHeight) / CDbl(Math.Max(tickCount - 2, 2))))
             ' d is the pointer's bottom edge, moved up from the inner bottom as the value grows.
             ' The top sits one pointer thickness above it.
             d = Height - Padding.Bottom
-            d -= CInt(Math.Round(((e2 - (2 * len2 / 10)) * (Math.Max(Math.Min(val, Maximum), Minimum) - Minimum)) / CDbl(Math.Max(Maximum - Minimum, 1))))
-            Return New Rectangle(CInt(Math.Round(Padding.Left + e1 / 10.0R)), _
-                    CInt(Math.Round(d - 2 * len2 / 10.0R)), _
-                CInt(Math.Round(Math.Max((4 * e1) / 5.0R, 10.0R))), _
-                CInt(Math.Round(Math.Max((2 * len2) / 10.0R, 10.0R))))
+            d -= CInt(Math.Round(((innerHeight - (2 * slen / 10)) * (Math.Max(Math.Min(val, Maximum), Minimum) - Minimum)) / CDbl(Math.Max(Maximum - Minimum, 1))))
+            Return New Rectangle(CInt(Math.Round(Padding.Left + innerWidth / 10.0R)), _
+                    CInt(Math.Round(d - 2 * slen / 10.0R)), _
+                CInt(Math.Round(Math.Max((4 * innerWidth) / 5.0R, 10.0R))), _
+                CInt(Math.Round(Math.Max((2 * slen) / 10.0R, 10.0R))))
     End If
   End Function
 

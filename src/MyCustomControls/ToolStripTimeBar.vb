@@ -6,7 +6,7 @@ Imports System.ComponentModel.Design
 
 #End Region
 Namespace MyCustomControls
-#Region " MyProgressBarToolStripItem "
+#Region " ToolStripTimeBar "
 
 ''' <summary>
 ''' Availability All lets the designer add this item to any ToolStrip kind.

@@ -153,7 +153,7 @@ Namespace MyCustomControls
         ''' Field initializers run after MyBase.New, so TrackBar already returns the hosted control
         ''' when this WithEvents field is assigned.
         ''' </summary>
-        Private WithEvents m_withevts As TrackBar = TrackBar
+        Private WithEvents m_trackBar As TrackBar = TrackBar
 
         Public Event ValueChanged(sender As Object, e As EventArgs)
 
@@ -161,7 +161,7 @@ Namespace MyCustomControls
         ''' Re-raised with Me as sender so handlers get this ToolStrip item rather than the inner
         ''' TrackBar.
         ''' </summary>
-        Private Sub TrackBar_ValueChanged(sender As Object, e As EventArgs) Handles m_withevts.ValueChanged
+        Private Sub TrackBar_ValueChanged(sender As Object, e As EventArgs) Handles m_trackBar.ValueChanged
             RaiseEvent ValueChanged(Me, e)
         End Sub
 

@@ -212,14 +212,14 @@ Namespace MyCustomControls
     Public Class ToolStripLabelledUpDown
         Inherits ToolStripControlHost
 
-        Private WithEvents m_withevts As MyLabelledUpDown
+        Private WithEvents m_labelledUpDown As MyLabelledUpDown
 
         Sub New()
             MyBase.New(New MyLabelledUpDown())
             ' This points at the same instance that MyBase.New hosted, so the control's
             ' ValueChanged reaches this item's handler. It can only be set after the base
             ' constructor has run.
-            m_withevts = MyLabelledUpDown()
+            m_labelledUpDown = MyLabelledUpDown()
         End Sub
 
         <Browsable(False)> _
@@ -310,7 +310,7 @@ Namespace MyCustomControls
         End Property
 
         Public Event ValueChanged(ByVal sender As Object, ByVal ea As EventArgs)
-        Private Sub MyLabelledUpDown_ValueChanged(ByVal sender As Object, ByVal ea As EventArgs) Handles m_withevts.ValueChanged
+        Private Sub MyLabelledUpDown_ValueChanged(ByVal sender As Object, ByVal ea As EventArgs) Handles m_labelledUpDown.ValueChanged
             RaiseEvent ValueChanged(sender, ea)
         End Sub
 
