@@ -1,7 +1,7 @@
 Imports System.IO
 
 ''' <summary>
-''' Jobs 17-26: the playback window as the host's Startup creates it, and the rules it rests on.
+''' The playback window as the host's Startup creates it, and the rules it rests on.
 ''' The sample is 8 x 4 RGB pixels, 60 frames of 50 ms: frames 0-19 light one red pixel each,
 ''' 20-39 light every pixel half green, 40-59 are dark; a note sits on frame 20.
 ''' </summary>

@@ -1,7 +1,7 @@
 Imports System.IO
 
 ''' <summary>
-''' Jobs 1-7: the plug-in as the stand-in host loads and calls it.
+''' The plug-in as the stand-in host loads and calls it.
 ''' </summary>
 Public Class PlugInTests
 

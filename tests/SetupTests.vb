@@ -1,7 +1,7 @@
 Imports System.IO
 
 ''' <summary>
-''' Jobs 8-16: the setup dialog and the performance options as the host's Setup menu item opens
+''' The setup dialog and the performance options as the host's Setup menu item opens
 ''' them, and the rules they rest on. The sample's grid is 8 x 4 RGB pixels at cell size 8; pixel
 ''' n (channels 3n+1..3n+3) lights the cell (n mod 8, n \ 8).
 ''' </summary>
