@@ -176,8 +176,7 @@ ErrorHandler:
         m_editorPlayback = CType(sys.InstantiateForm(ctor, m_seq, m_setupNode, m_channels, m_startChannel, m_endChannel), GridEditorPlayback)
         Return
 ErrorHandler:
-        Dim msg As New System.Text.StringBuilder
-        ReportError("Startup " & msg.ToString)
+        ReportError("Startup ")
     End Sub
 
     Public Sub [Event](ByVal channelValues As Byte()) Implements Vixen.IEventDrivenOutputPlugIn.Event
@@ -205,13 +204,11 @@ ErrorHandler:
     Public Sub Shutdown() Implements Vixen.IHardwarePlugin.Shutdown
         On Error GoTo ErrorHandler
         DebugMsg("shutdown " & m_setupNode.Attributes("id").Value & " at " & Date.Now)
-        Dim InvokeNew As MethodInvoker = Nothing
         If m_editorPlayback IsNot Nothing Then
             ' A form may only be touched on the thread that created it, so Hide and Dispose are
             ' marshalled there when needed.
             If m_editorPlayback.InvokeRequired Then
-                If InvokeNew Is Nothing Then InvokeNew = AddressOf HideAndDispose
-                m_editorPlayback.Invoke(InvokeNew)
+                m_editorPlayback.Invoke(New MethodInvoker(AddressOf HideAndDispose))
             Else
                 m_editorPlayback.Hide()
                 m_editorPlayback.Dispose()

@@ -463,7 +463,7 @@ Public Class MyTimeBar
     Else
             ' Measured up from the inner bottom, less the grab offset, so the slider's bottom edge
             ' follows the mouse.
-            edge = CInt(Height - Padding.Bottom - xy.Y - m_mouseOfs)
+            edge = Height - Padding.Bottom - xy.Y - m_mouseOfs
             track = Height - Padding.Top - Padding.Bottom - m_SliderRect(0).Height
     End If
 
