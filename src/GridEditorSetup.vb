@@ -847,15 +847,15 @@ L0:     '###10### Throws an error up the call stack
 
     Private Sub perfToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles perfToolStripMenuItem.Click
         '## fetch node (or create if not present)
-        Dim lpnode As Xml.XmlNode = m_setupNode.SelectSingleNode("Performance")
+        Dim perfNode As Xml.XmlNode = m_setupNode.SelectSingleNode("Performance")
         ' The Performance node is created on first use. The dialog gets the channel count of this
         ' range.
-        If lpnode Is Nothing Then
-            lpnode = Vixen.Xml.SetValue(m_setupNode, "Performance", String.Empty)
+        If perfNode Is Nothing Then
+            perfNode = Vixen.Xml.SetValue(m_setupNode, "Performance", String.Empty)
         End If
 
         '## configure performance dialog and display (modal)
-        Dim perfwin As New PerformanceOptionsWindow(lpnode, m_endChannel - m_startChannel + 1)
+        Dim perfwin As New PerformanceOptionsWindow(perfNode, m_endChannel - m_startChannel + 1)
         perfwin.ShowDialog()
         perfwin.Dispose()
 
