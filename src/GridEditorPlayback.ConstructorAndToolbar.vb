@@ -38,12 +38,7 @@ Partial Public Class GridEditorPlayback
         gridBitmap = Convert.FromBase64String(setupNode.SelectSingleNode("BackgroundImage").InnerText)
 30:
         If gridBitmap.Length > 0 Then
-            ' A copy, since a bitmap read from a stream needs the stream for as long as it lives.
-            Dim ms As New IO.MemoryStream(gridBitmap)
-            Dim src As New Bitmap(ms)
-            m_bkgImageBitmap = New Bitmap(src)
-            src.Dispose()
-            ms.Dispose()
+            m_bkgImageBitmap = GridHelpers.LoadBitmap(gridBitmap)
         End If
 31:
         displayNode = setupNode.SelectSingleNode("Display")

@@ -763,13 +763,7 @@ L0:     '###10### Throws an error up the call stack
         End Select
 
         '## create bitmap from the loaded data
-        ' A copy, since a bitmap read from a stream needs the stream for as long as it lives.
-        Dim ms As New System.IO.MemoryStream(data)
-        Dim src As New Bitmap(ms)
-        Dim bmp As New Bitmap(src)
-        src.Dispose()
-        ms.Close()
-        ms.Dispose()
+        Dim bmp As Bitmap = GridHelpers.LoadBitmap(data)
 
         ' The picture box takes the image's pixel size, so the grid becomes image width \ pitch
         ' cells.
@@ -1640,9 +1634,7 @@ L0:     '###10### Throws an error up the call stack
         'NOTE: use original resolution for optimum image quality
         databin = Convert.FromBase64String(m_setupNode.SelectSingleNode("BackgroundImage").InnerText)
         If databin.Length > 0 Then
-            Dim ms As New System.IO.MemoryStream(databin)
-            Me.SetBackground(New Bitmap(ms))
-            ms.Dispose()
+            Me.SetBackground(GridHelpers.LoadBitmap(databin))
         Else
             Me.SetBackground(Nothing)
         End If

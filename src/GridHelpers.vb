@@ -47,4 +47,14 @@ Public Class GridHelpers
         End If
     End Function
 
+    ''' <summary>
+    ''' A bitmap read from a stream needs the stream for as long as it lives, so this returns a
+    ''' copy that does not.
+    ''' </summary>
+    Public Shared Function LoadBitmap(data As Byte()) As Bitmap
+        Using ms As New IO.MemoryStream(data), src As New Bitmap(ms)
+            Return New Bitmap(src)
+        End Using
+    End Function
+
 End Class
