@@ -477,9 +477,7 @@ err:
 				' one-color channel has no RGB info, use greatest intensity as value
 				m_seq.EventValues(chnum, frame) = CByte((Math.Max(c.R, Math.Max(c.G, c.B))))
 			Else
-				' With five channels blue is at +3 and white at +2; with four, blue is at +2
-				' and white at +3.
-				blueOffset = CInt(MyExt.IIf(m_chwidth = 5, 3, 2))
+				blueOffset = BlueChannelOffset()
 				' if (3 or more) and 4-color, use R=B=G, G=0,  B=0
 				If m_chwidth >= 4 AndAlso (c.R = c.G And c.G = c.B) Then
 					m_seq.EventValues(chnum, frame) = 0
@@ -502,6 +500,13 @@ err:
 		End Try
 	End Sub
 
+	''' <summary>
+	''' With five channels blue is at +3 and white at +2; with four, blue is at +2 and white at +3.
+	''' </summary>
+	Private Function BlueChannelOffset() As Integer
+		Return CInt(MyExt.IIf(m_chwidth = 5, 3, 2))
+	End Function
+
 	Private Sub CopyPixelColor(ByVal chnum As Integer, ByVal frame As Integer)
 		Dim c As Color = GetPixelColor(chnum)
 		m_selectedPalette = Nothing
@@ -520,10 +525,10 @@ err:
 			Dim g As Byte = 0
 			Dim b As Byte = 0
 			If m_chwidth >= 2 Then g = m_seq.EventValues(chnum + 1, m_curframe)
-			If m_chwidth >= 3 Then b = m_seq.EventValues(chnum + CInt(MyExt.IIf(m_chwidth = 5, 3, 2)), m_curframe)
+			If m_chwidth >= 3 Then b = m_seq.EventValues(chnum + BlueChannelOffset(), m_curframe)
 			If m_chwidth >= 4 Then
-				' Reads white from the same offsets that SetPixelColor writes.
-				Dim i As Byte = m_seq.EventValues(chnum + CInt(MyExt.IIf(m_chwidth = 5, 2, 3)), m_curframe)
+				' Reads white from the same offset that SetPixelColor writes.
+				Dim i As Byte = m_seq.EventValues(chnum + 5 - BlueChannelOffset(), m_curframe)
 				r = Math.Max(r, i)
 				g = Math.Max(g, i)
 				b = Math.Max(b, i)
