@@ -210,8 +210,7 @@ ErrorHandler:
             If m_editorPlayback.InvokeRequired Then
                 m_editorPlayback.Invoke(New MethodInvoker(AddressOf HideAndDispose))
             Else
-                m_editorPlayback.Hide()
-                m_editorPlayback.Dispose()
+                HideAndDispose()
             End If
             ' Clearing the reference makes later Event calls return early.
             m_editorPlayback = Nothing
